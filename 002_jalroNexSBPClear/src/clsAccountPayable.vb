@@ -1,0 +1,87 @@
+Imports System.Text
+Imports System.Xml.Serialization
+Imports System.Data.SqlClient
+Imports SBPDAL
+''' <summary>
+''' Deletes payable details and then their headers in one batch, limited by PaymentID range and
+''' PayDate range.
+''' </summary>
+Public Class clsAccountPayable
+    Inherits clsBase
+    Private _BegID As String = ""
+    Private _EndID As String = Chr(255)
+    Private _BegDate As String = "1911/1/1"
+    Private _EndDate As String = "9999/12/31"
+
+    Friend WriteOnly Property BegDate() As String
+        Set(ByVal Value As String)
+            _BegDate = Value
+            ' Non-date input, including empty, becomes 1911/1/1 here and 9999/12/31 for the end,
+            ' so both date filters are always appended.
+            _BegDate = CType(IIf(IsDate(Value), Value, "1911/1/1"), String)
+        End Set
+    End Property
+    Friend WriteOnly Property EndDate() As String
+        Set(ByVal Value As String)
+            _EndDate = Value
+            _EndDate = CType(IIf(IsDate(Value), Value, "9999/12/31"), String)
+        End Set
+    End Property
+    Friend WriteOnly Property BegID() As String
+        Set(ByVal Value As String)
+            _BegID = Value
+        End Set
+    End Property
+
+    Friend WriteOnly Property EndID() As String
+        Set(ByVal Value As String)
+            ' The Chr(255) suffix makes EndID "Y01" also cover "Y015", as long as Chr(255) sorts
+            ' after the ID characters.
+            _EndID = Value & Chr(255)
+        End Set
+    End Property
+    Friend Overrides Function ClearData() As Boolean
+
+        Dim ConnectionString As SqlConnection = New SqlConnection(Me.ConnectionString)
+        Dim intRowAffect As Integer = 0
+        Dim strSQL As New StringBuilder
+        intRowAffect = 0
+        ' Details must be deleted first. They are picked through the join on the header's PayDate,
+        ' and once the headers are gone the join matches nothing.
+        strSQL.Append("DELETE AccountPayableDetail  FROM AccountPayableDetail INNER JOIN  ")
+        strSQL.Append("AccountPayableMaster ON AccountPayableDetail.PaymentID = AccountPayableMaster.PaymentID  ")
+        strSQL.Append("WHERE AccountPayableDetail.PaymentID>=@BegID And AccountPayableDetail.PaymentID <=@EndID ")
+        If _BegDate <> "" Then
+            strSQL.Append("And PayDate>=@BegDate ")
+        End If
+        If _EndDate <> "" Then
+            strSQL.Append("And PayDate<=@EndDate ")
+        End If
+        ' The ID and date filters match the detail delete, so the headers removed are the ones
+        ' whose details were just removed.
+        strSQL.Append("DELETE  FROM AccountPayableMaster ")
+        strSQL.Append("WHERE PaymentID>=@BegID And PaymentID <=@EndID ")
+        If _BegDate <> "" Then
+            strSQL.Append("And PayDate>=@BegDate ")
+        End If
+        If _EndDate <> "" Then
+            strSQL.Append("And PayDate<=@EndDate ")
+        End If
+        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, ConnectionString)
+        commandQuery.Parameters.Add("@BegID", _BegID)
+        commandQuery.Parameters.Add("@EndID", _EndID)
+        commandQuery.Parameters.Add("@BegDate", _BegDate)
+        commandQuery.Parameters.Add("@EndDate", _EndDate)
+        Try
+            ConnectionString.Open()
+            intRowAffect = commandQuery.ExecuteNonQuery()
+            MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            ' Any exception, from Open or either DELETE, ends here, and Close below still runs
+            ' because the error is swallowed.
+            MessageBox.Show("清除失敗!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End Try
+        ConnectionString.Close()
+
+    End Function
+End Class
