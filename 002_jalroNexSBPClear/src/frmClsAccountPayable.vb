@@ -6,11 +6,11 @@ Public Class frmClsAccountPayable
         InitializeComponent()
     End Sub
 
-    Private Sub dtBegDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dtBegDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtBegDate.ValueChanged
         Me.txBegDate.Text = Format(Me.dtBegDate.Text, "Short Date")
         Me.txBegDate.Focus()
     End Sub
-    Private Sub dtEndDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dtEndDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtEndDate.ValueChanged
         Me.txEndDate.Text = Format(Me.dtEndDate.Text, "Short Date")
         Me.txEndDate.Focus()
     End Sub

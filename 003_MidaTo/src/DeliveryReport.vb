@@ -31,7 +31,7 @@ Public Class DeliveryReport
     ''' a value is given.
     ''' </summary>
     Private mstrEndProductID As String = ""
-    Private objUti As New SBPDAL.Utility
+    Private objUti As New Utility
 
     ''' <summary>
     ''' 記錄起值

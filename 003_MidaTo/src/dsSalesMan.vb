@@ -1,0 +1,6 @@
+''' <summary>
+''' The DataSet that SalesMan.CreateDataSet fills.
+''' </summary>
+Public Class dsSalesMan
+    Inherits System.Data.DataSet
+End Class
