@@ -25,6 +25,7 @@ Public Class Engine
         Inherits Exception
     End Class
 
+    Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSERVER_TRACE") IsNot Nothing
     Private ReadOnly s As Session
     Private ReadOnly w As TdsWriter
     Private depth As Integer
@@ -34,6 +35,7 @@ Public Class Engine
     Private tokens As IList(Of TSqlParserToken)
     Private starts As Dictionary(Of Integer, List(Of TSqlFragment))
     Private schema As Dictionary(Of String, Dictionary(Of String, String))
+    Private ReadOnly active As New HashSet(Of TSqlFragment)
 
     Public Sub New(ByVal session As Session, ByVal writer As TdsWriter)
         s = session
@@ -398,6 +400,7 @@ Public Class Engine
     Private Function Command(ByVal sql As String, ByVal vars As Dictionary(Of String, Variable), ByVal ParamArray pairs As Object()) As SqliteCommand
         Dim cmd As SqliteCommand = s.Conn.CreateCommand()
         cmd.CommandText = sql
+        If Trace Then Console.Error.WriteLine(sql)
         If vars IsNot Nothing Then
             For Each v In vars.Values
                 cmd.Parameters.AddWithValue("@" & v.Name.TrimStart("@"c).ToLower(), ToSqlite(v.Value))
@@ -630,12 +633,17 @@ Public Class Engine
             If starts.ContainsKey(i) Then
                 For Each f In starts(i)
                     If f Is self OrElse f.LastTokenIndex > last Then Continue For
-                    If f.FirstTokenIndex = self?.FirstTokenIndex AndAlso f.LastTokenIndex = self?.LastTokenIndex Then Continue For
+                    If active.Contains(f) Then Continue For
                     If best Is Nothing OrElse f.LastTokenIndex > best.LastTokenIndex Then best = f
                 Next
             End If
             If best IsNot Nothing Then
-                sb.Append(" " & Special(best) & " ")
+                active.Add(best)
+                Try
+                    sb.Append(" " & Special(best) & " ")
+                Finally
+                    active.Remove(best)
+                End Try
                 i = best.LastTokenIndex + 1
                 Continue While
             End If

@@ -45,6 +45,8 @@ Public Class Session
         Catch ex As IOException
         Catch ex As ObjectDisposedException
         Catch ex As SocketException
+        Catch ex As Exception
+            Console.Error.WriteLine("session " & Spid & ": " & ex.ToString())
         Finally
             If Conn IsNot Nothing Then Conn.Close()
             SyncLock Program.Sessions
