@@ -99,6 +99,16 @@ Public Class Engine
         Return New SqlError(50000, m)
     End Function
 
+    ''' <summary>Creates the database and runs a script file on it, its batches split on "GO" as WINBase's AppendData splits them.</summary>
+    Public Shared Sub LoadScript(ByVal db As String, ByVal file As String)
+        Dim s As New Session(Nothing, 0)
+        s.UseDatabase(db)
+        For Each batch In IO.File.ReadAllText(file).Split(New String() {"GO"}, StringSplitOptions.None)
+            If batch.Trim() <> "" Then Call New Engine(s, New TdsWriter).RunText(batch, New Dictionary(Of String, Variable)(StringComparer.OrdinalIgnoreCase))
+        Next
+        s.Conn.Close()
+    End Sub
+
     Private Sub RunText(ByVal sql As String, ByVal vars As Dictionary(Of String, Variable))
         Dim script As TSqlScript = Parse(sql)
         For Each b In script.Batches

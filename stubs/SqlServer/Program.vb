@@ -1,7 +1,8 @@
 ' Stand-in for Microsoft SQL Server: a small TDS server on 127.0.0.1 that keeps each database as a
 ' SQLite file in a data folder, translates the T-SQL it receives and runs it there, so that the
 ' project's unchanged System.Data.SqlClient code has a server to talk to.
-' Start: dotnet SqlServer.dll PORT DATAFOLDER USER PASSWORD
+' Start: dotnet SqlServer.dll PORT DATAFOLDER USER PASSWORD [DATABASE SCRIPT]
+' (with DATABASE and SCRIPT, a database that does not exist yet is created and the script run on it)
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -25,6 +26,7 @@ Module Program
         LoginPassword = args(3)
         SQLitePCL.Batteries_V2.Init()
         Engine.OpenDatabase("master").Close()
+        If args.Length >= 6 AndAlso Not Engine.DatabaseExists(args(4)) Then Engine.LoadScript(args(4), args(5))
         Dim listener As New TcpListener(IPAddress.Loopback, CInt(args(0)))
         listener.Start()
         Console.WriteLine("listening on 127.0.0.1:" & args(0))
