@@ -89,9 +89,9 @@ Public Class Engine
         If mt.Success Then Return New SqlError(2627, "Violation of PRIMARY KEY constraint. Cannot insert duplicate key in object 'dbo." & mt.Groups(1).Value & "'.", 14)
         mt = Regex.Match(m, "NOT NULL constraint failed: (\w+)\.(\w+)")
         If mt.Success Then Return New SqlError(515, "Cannot insert the value NULL into column '" & mt.Groups(2).Value & "', table '" & s.Database & ".dbo." & mt.Groups(1).Value & "'; column does not allow nulls.")
-        mt = Regex.Match(m, "no such table: (\S+)")
+        mt = Regex.Match(m, "no such table: ([^\s']+)")
         If mt.Success Then Return New SqlError(208, "Invalid object name '" & mt.Groups(1).Value & "'.")
-        mt = Regex.Match(m, "no such column: (\S+)")
+        mt = Regex.Match(m, "no such column: ([^\s']+)")
         If mt.Success Then Return New SqlError(207, "Invalid column name '" & mt.Groups(1).Value & "'.")
         mt = Regex.Match(m, "table ""?(\w+)""? already exists")
         If mt.Success Then Return New SqlError(2714, "There is already an object named '" & mt.Groups(1).Value & "' in the database.")
@@ -628,7 +628,17 @@ Public Class Engine
 
     ''' <summary>The fragment's text in SQLite's dialect.</summary>
     Private Function T(ByVal frag As TSqlFragment) As String
+        If Not active.Contains(frag) AndAlso starts.ContainsKey(frag.FirstTokenIndex) AndAlso starts(frag.FirstTokenIndex).Contains(frag) Then Return Guarded(frag)
         Return Emit(frag.FirstTokenIndex, frag.LastTokenIndex, frag, -1, -1)
+    End Function
+
+    Private Function Guarded(ByVal f As TSqlFragment) As String
+        active.Add(f)
+        Try
+            Return " " & Special(f) & " "
+        Finally
+            active.Remove(f)
+        End Try
     End Function
 
     Private Function Emit(ByVal first As Integer, ByVal last As Integer, ByVal self As TSqlFragment, ByVal skipFrom As Integer, ByVal skipTo As Integer) As String
@@ -648,12 +658,7 @@ Public Class Engine
                 Next
             End If
             If best IsNot Nothing Then
-                active.Add(best)
-                Try
-                    sb.Append(" " & Special(best) & " ")
-                Finally
-                    active.Remove(best)
-                End Try
+                sb.Append(Guarded(best))
                 i = best.LastTokenIndex + 1
                 Continue While
             End If
@@ -880,7 +885,7 @@ Public Class Engine
 
     Private Shared Function DiskPath(ByVal p As String) As String
         p = p.Replace("\"c, "/"c)
-        If Regex.IsMatch(p, "^[A-Za-z]:/") Then p = p.Substring(2)
+        If Regex.IsMatch(p, "^[A-Za-z]:/") Then p = p.Substring(3)
         Return If(Path.IsPathRooted(p), p, Path.Combine(Program.DataFolder, p))
     End Function
 
@@ -888,10 +893,14 @@ Public Class Engine
         If Not DatabaseExists(db) Then Throw New SqlError(911, "Database '" & db & "' does not exist. Make sure that the name is entered correctly.")
         Dim target As String = DiskPath(file)
         If IO.File.Exists(target) Then IO.File.Delete(target)
-        Using src As SqliteConnection = OpenDatabase(db), dst As New SqliteConnection("Data Source=" & target & ";Pooling=False")
-            dst.Open()
-            src.BackupDatabase(dst)
-        End Using
+        Try
+            Using src As SqliteConnection = OpenDatabase(db), dst As New SqliteConnection("Data Source=" & target & ";Pooling=False")
+                dst.Open()
+                src.BackupDatabase(dst)
+            End Using
+        Catch ex As SqliteException
+            Throw New SqlError(3201, "Cannot open backup device '" & file & "'. Operating system error 3(The system cannot find the path specified.).")
+        End Try
         w.Message(&HAB, 3014, 0, "BACKUP DATABASE successfully processed.")
     End Sub
 
