@@ -10,10 +10,7 @@ Public Class ClearProgramTests
     Private Const Done As String = "清除成功!!"
 
     Private Shared Sub Reset()
-        Db.Exec("DELETE FROM AccountReceivableDetail DELETE FROM AccountReceivableMaster DELETE FROM AccountPayableDetail " &
-                "DELETE FROM AccountPayableMaster DELETE FROM DeliveryDetail DELETE FROM DeliveryMaster DELETE FROM PurchaseDetail " &
-                "DELETE FROM PurchaseMaster DELETE FROM QuotationMaster DELETE FROM Customer DELETE FROM Supplier " &
-                "DELETE FROM Product DELETE FROM SalesMan DELETE FROM Bank")
+        Db.Clear()
     End Sub
 
     Private Shared Function Ids(ByVal sql As String) As String

@@ -41,6 +41,14 @@ Public Module Db
         If Not created OrElse Not loaded Then Throw New Exception("database not created: " & String.Join(" / ", UI.Texts))
     End Sub
 
+    ''' <summary>Empties the business tables, details before their masters.</summary>
+    Public Sub Clear()
+        Exec("DELETE FROM AccountReceivableDetail DELETE FROM AccountReceivableMaster DELETE FROM AccountPayableDetail " &
+             "DELETE FROM AccountPayableMaster DELETE FROM DeliveryDetail DELETE FROM DeliveryMaster DELETE FROM PurchaseDetail " &
+             "DELETE FROM PurchaseMaster DELETE FROM AdjustDetail DELETE FROM AdjustMaster DELETE FROM InvoiceDetail DELETE FROM InvoiceMaster " &
+             "DELETE FROM QuotationMaster DELETE FROM Customer DELETE FROM Supplier DELETE FROM Product DELETE FROM SalesMan DELETE FROM Bank")
+    End Sub
+
     ''' <summary>Runs SQL directly, for a test's own rows and checks.</summary>
     Public Function Exec(ByVal sql As String) As Integer
         Using cn As New SqlConnection(ConnectionString)

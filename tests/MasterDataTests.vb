@@ -6,8 +6,7 @@ Imports MidaTo
 ''' </summary>
 Public Class MasterDataTests
     Private Shared Sub Reset()
-        Db.Exec("DELETE FROM DeliveryDetail DELETE FROM DeliveryMaster DELETE FROM PurchaseDetail DELETE FROM PurchaseMaster " &
-                "DELETE FROM Customer DELETE FROM Supplier DELETE FROM Product DELETE FROM SalesMan DELETE FROM Bank")
+        Db.Clear()
     End Sub
 
     Private Shared Function Save(ByVal dal As SBPDAL.DALBase, ByVal ds As DataSet) As Boolean

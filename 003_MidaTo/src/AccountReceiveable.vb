@@ -217,10 +217,10 @@ Public Class AccountReceiveable
                 .Append("And DueDate<=@EndDueDate ")
             End If
             If mstrBegCheckNo <> "" Then
-                .Append("And CheckNo>=@BegCheckNo ")
+                .Append("And NoteNo>=@BegCheckNo ")
             End If
             If mstrEndCheckNo <> "" Then
-                .Append("And CheckNo<=@EndCheckNo ")
+                .Append("And NoteNo<=@EndCheckNo ")
             End If
         End With
         Return strSQL.ToString
@@ -412,7 +412,7 @@ Public Class AccountReceiveable
             .Add("@ReceiveType", SqlDbType.VarChar, 1, "ReceiveType")
 
             .Add("@VoucID", SqlDbType.VarChar, 10, "VoucID")
-            .Add("@Notes", SqlDbType.VarBinary, 100, "Notes")
+            .Add("@Notes", SqlDbType.VarChar, 100, "Notes")
         End With
     End Sub
 
