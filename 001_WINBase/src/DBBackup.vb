@@ -144,7 +144,7 @@ Public Class DBBackup
         Dim sql As String = Application.StartupPath & "\" & fileName
 
         Dim sReader As StreamReader
-        sReader = New StreamReader(sql, System.Text.UnicodeEncoding.Default, False)
+        sReader = New StreamReader(sql, System.Text.Encoding.Unicode, False)
         Dim sbBuffer As String = sReader.ReadToEnd()
         sReader.Close()
 
@@ -456,7 +456,12 @@ Public Class DBBackup
         txtPassword = txtPassword.Replace("|", "")
 
         If txtPassword <> Password Then
-            br.Close()
+            ' Closing mid-file makes the decryptor check padding it has not reached; the file is
+            ' closed all the same.
+            Try
+                br.Close()
+            Catch ex As CryptographicException
+            End Try
             Return False
         End If
         bw = New BinaryWriter(File.OpenWrite(fdout))

@@ -322,13 +322,13 @@ Public Class SQLHelper
     Public Sub copyDirAndFile(ByVal source As String, ByVal target As String)
 
         For Each i As String In System.IO.Directory.GetDirectories(source)
-            Dim folderName As String = i.Substring(i.LastIndexOf("\"))
+            Dim folderName As String = "\" & System.IO.Path.GetFileName(i)
             System.IO.Directory.CreateDirectory(String.Format("{0}{1}", target, folderName))
             copyDirAndFile(String.Format("{0}{1}", source, folderName), String.Format("{0}{1}", target, folderName))
         Next
 
         For Each i As String In System.IO.Directory.GetFiles(source)
-            Dim fileName As String = i.Substring(i.LastIndexOf("\"))
+            Dim fileName As String = "\" & System.IO.Path.GetFileName(i)
             System.IO.File.Copy(i, String.Format("{0}{1}", target, fileName), True)
         Next
 

@@ -633,6 +633,7 @@ Public Class SingleFormBase
         ' Bound controls must use the same data source and table name to share this manager and
         ' follow its position.
         BMaster = Me.BindingContext(Me.CurrDataSet, MasterTable)
+        AddHandler Me.CurrDataSet.Tables(MasterTable).ColumnChanged, AddressOf Column_Changed
         ' Until this runs, the mode is None, which disables every toolbar button.
         actionMode = FormActionMode.Brows
     End Sub

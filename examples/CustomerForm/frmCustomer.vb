@@ -33,6 +33,7 @@ Public Class frmCustomer
         Dim dal As SBPIDAL.IDAL = objCustomer
         dsCustomer = objCustomer.CreateDataSet()
         InitDataAccessObject(dsCustomer, "Customer", dal)
+        ControlDataCount()
         For Each box As TextBox In New TextBox() {txCustomerID, txCustomerAttribName, txCustomerName}
             box.DataBindings.Clear()
             box.DataBindings.Add("Text", dsCustomer, "Customer." & box.Name.Substring(2))
