@@ -91,6 +91,27 @@ Public Class BaseFormTests
     End Sub
 
     <Fact>
+    Public Sub BackgroundPictureReturnsWhenTheLastChildCloses()
+        Dim shown As New List(Of Boolean)
+        UI.Run(Sub()
+                   Dim main As New Form With {.IsMdiContainer = True}
+                   Dim pbx As New PictureBox With {.Name = "pbxBackground", .Visible = False}
+                   main.Controls.Add(pbx)
+                   main.Show()
+                   Dim a As New jalroNex.SBPClear.frmClsSalesMan With {.MdiParent = main}
+                   Dim b As New jalroNex.SBPClear.frmClsSupplier With {.MdiParent = main}
+                   a.Show()
+                   b.Show()
+                   a.Close()
+                   shown.Add(pbx.Visible)
+                   b.Close()
+                   shown.Add(pbx.Visible)
+                   main.Close()
+               End Sub)
+        Assert.Equal(New Boolean() {False, True}, shown.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub TreeViewOpensAndClosesOnItsHeader()
         Dim heights As New List(Of Integer)
         Dim picked As Integer = 0
