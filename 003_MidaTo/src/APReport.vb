@@ -144,7 +144,7 @@ Public Class APReport
                     strT = "AP240"
                     strSQL.Append("SELECT SupplierID, SupplierAttribName, Prepaid AS Advance FROM Supplier ")
                     strSQL.Append("WHERE (Prepaid <> 0) AND SupplierID>=@BegID And SupplierID<=@EndID ")
-                    If mstrSupplier <> "" Then strSQL.Append("And SupplierAttribName LIKE @SupplierAttribName ")
+                    If mstrSupplier <> "" Then strSQL.Append("And SupplierAttribName LIKE @SupplierName ")
                 Case "AP280"
                     strT = "AP280"
                     ' The table name and ORDER BY SupplierID are what CreateDsAP280 depends on

@@ -257,11 +257,11 @@ Public Class PurchaseReport
                     End If
 
                     If mstrBegInv <> "" Then
-                        strCommand.Append("And InvoiceNo  >= @BegInvNo ")
+                        strCommand.Append("And PurchaseMaster.InvoiceNo  >= @BegInvNo ")
                     End If
 
                     If mstrEndInv <> "" Then
-                        strCommand.Append("And InvoiceNo  <= @EndInvNo ")
+                        strCommand.Append("And PurchaseMaster.InvoiceNo  <= @EndInvNo ")
                     End If
                     ' The invoice-date fields likewise always hold a date, so this filter always
                     ' applies, and rows with a NULL InvoiceDate never match. The invoice-number

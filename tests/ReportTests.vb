@@ -1,0 +1,133 @@
+Imports MidaTo
+
+''' <summary>
+''' MidaTo's reports and the period closing on documents made here, with figures worked out by
+''' hand: P1 bought 10 at 10 on 2024/1/5, 4 sold at 25 on 2024/2/10 to C1 (60 still owed), V1
+''' owed 100 with 40 paid before February and 30 in it.
+''' </summary>
+Public Class ReportTests
+    Private Shared Sub Documents()
+        Db.Clear()
+        Db.Exec("INSERT INTO SalesMan(SalesManID, ChineseName) VALUES ('S1', '王') " &
+                "INSERT INTO Customer(CustomerID, CustomerAttribName, SalesManID, Advance, CreditBalance) VALUES ('C1', '甲', 'S1', 30, -20) " &
+                "INSERT INTO Supplier(SupplierID, SupplierAttribName, InvoiceNo, Prepaid) VALUES ('V1', '乙', '87654321', 50) " &
+                "INSERT INTO Product(ProductID, ProductName, Unit) VALUES ('P1', '螺絲', '個') INSERT INTO Product(ProductID, ProductName, Unit) VALUES ('P15', '螺帽', '個') " &
+                "INSERT INTO Bank(BankID, BankName) VALUES ('004', '臺銀') " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, PurchaseProperty, InvoiceNo, InvoiceDate, AccountPayable, Paid) VALUES ('2024010501', '2024/1/5', 'V1', '1', 'AA01', '2024/1/5', 100, 40) " &
+                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024010501', 1, 'P1', 10, 100) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, PurchaseProperty, InvoiceNo, InvoiceDate, AccountPayable, Paid) VALUES ('2024020301', '2024/2/3', 'V1', '1', 'AA02', '2024/2/3', 50, 0) " &
+                "INSERT INTO AccountPayableMaster(PaymentID, PayDate, SupplierID, PayAmount, TotalBalance) VALUES ('Y1', '2024/1/20', 'V1', 40, 40) " &
+                "INSERT INTO AccountPayableMaster(PaymentID, PayDate, SupplierID, PayAmount, TotalBalance) VALUES ('Y2', '2024/2/20', 'V1', 30, 30) " &
+                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, SalesManID, DeliveryProperty, InvoiceDate, Amount, AccountReceivable, Received) VALUES ('2024021001', '2024/2/10', 'C1', 'S1', '1', '2024/2/10', 100, 100, 40) " &
+                "INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity, SalesUnitPrice, SalesAmount) VALUES ('2024021001', 1, 'P1', 4, 25, 100) " &
+                "INSERT INTO AccountReceivableMaster(ReceiveID, ReceiveDate, CustomerID, ReceiveAmount, TotalBalance) VALUES ('R1', '2024/2/15', 'C1', 40, 40) " &
+                "INSERT INTO AccountReceivableDetail(ReceiveID, DeliveryID, Balance) VALUES ('R1', '2024021001', 40)")
+    End Sub
+
+    <Fact>
+    Public Sub AdjustmentReports()
+        Documents()
+        Db.Exec("INSERT INTO AdjustMaster(AdjustNo, AdjustDate) VALUES ('A1', '2024/3/1') INSERT INTO AdjustDetail(AdjustNo, ProductID, FinalQTY, AdjustQTY) VALUES ('A1', 'P1', 6, 5) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, PurchaseProperty) VALUES ('2024030101', '2024/3/1', '4') INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity) VALUES ('2024030101', 0, 'P1', -1)")
+        Dim t As DataTable = New ADReport With {.AdjustNo = "A1"}.CreateDataSet("AD102").Tables("AdjustMaster")
+        Assert.Equal("螺絲", t.Rows(0)("ProductName"))
+        Dim p As DataTable = New ADReport With {.BegDate = "", .EndDate = ""}.CreateDataSet("AD210").Tables("PurchaseMaster")
+        Assert.Equal(-1D, CDec(p.Rows.Cast(Of DataRow).Single()("PurchaseQuantity")))
+    End Sub
+
+    <Fact>
+    Public Sub PayableReportsAndBalance()
+        Documents()
+        Dim ap As New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}
+        Dim r As DataRow = ap.CreateDsAP230().Tables("AP230").Rows(0)
+        Assert.Equal(New Decimal() {60, 50, 30, 80}, New Decimal() {CDec(r("APBeginning")), CDec(r("APPeriod")), CDec(r("APPay")), CDec(r("APBalance"))})
+        Assert.Equal(1, New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDataSet("AP210").Tables("AP210").Rows.Count)
+        Assert.Equal(2, New APReport With {.UnPaid = True, .BegPurchaseDate = "", .EndPurchaseDate = ""}.CreateDataSet("AP220").Tables("PurchaseMaster").Rows.Count)
+        Assert.Equal(1, New APReport With {.SupplierName = "乙"}.CreateDataSet("AP240").Tables("AP240").Rows.Count)
+        Dim begging As DataTable = New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDsAP280().Tables("AP280")
+        Assert.Equal(60, begging.Rows.Cast(Of DataRow).Sum(Function(x) CInt(x("APBegging"))))
+    End Sub
+
+    <Fact>
+    Public Sub ReceivableReportsBalanceAndAging()
+        Documents()
+        Dim r As DataRow = New ARReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDsAR230().Tables("AR230").Rows(0)
+        Assert.Equal(New Decimal() {0, 100, 40, 60}, New Decimal() {CDec(r("ARBeginning")), CDec(r("ARPeriod")), CDec(r("ARReceive")), CDec(r("ARBalance"))})
+        Dim aging As DataRow = New ARReport With {.Year = "2024", .Month = "4"}.CreateDsAR250().Tables("AR250").Rows(0)
+        Assert.Equal(New Decimal() {0, 0, 60, 0, 0, 60}, New Decimal() {CDec(aging("AR0030")), CDec(aging("AR3160")), CDec(aging("AR6190")), CDec(aging("AR9120")), CDec(aging("AR1200")), CDec(aging("ARBalance"))})
+        Dim ar As New ARReport With {.BegDate = "", .EndDate = ""}
+        Assert.Equal(1, ar.CreateDataSet("AR210").Tables("AR210").Rows.Count)
+        Assert.Equal(1, New ARReport With {.BegDeliveryDate = "", .EndDeliveryDate = "", .UnReceive = True}.CreateDataSet("AR221").Tables("AR221").Rows.Count)
+        Assert.Equal(1, New ARReport().CreateDataSet("AR240").Tables("AR240").Rows.Count)
+        Assert.Equal(20D, CDec(New ARReport().CreateDsAR290().Tables("AR290").Rows(0)("AboveAMT")))
+    End Sub
+
+    <Fact>
+    Public Sub MasterDataListsWithPrefixEndID()
+        Documents()
+        Dim ba As New BAReport With {.EndID = "P1"}
+        Assert.Equal(2, ba.CreateDataSet("BA240").Tables("Product").Rows.Count)
+        Assert.Equal("王", New BAReport().CreateDataSet("BA220").Tables("Customer").Rows(0)("ChineseName"))
+        Assert.Equal(1, New BAReport().CreateDataSet("BA210").Tables("SalesMan").Rows.Count)
+        Assert.Equal(1, New BAReport With {.UnifyNo = "87654321"}.CreateDataSet("BA230").Tables("Supplier").Rows.Count)
+        Assert.Equal(1, New BAReport().CreateDataSet("BA250").Tables("Bank").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub StockCostAndProfit()
+        Documents()
+        Dim cs As New CSReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}
+        Dim stock As DataRow = cs.CreateDataset("CS210").Tables("CostData").Rows(0)
+        Assert.Equal(6D, CDec(stock("QTY")))
+        Assert.Equal(60D, CDec(stock("Cost")))
+        Dim profit As DataRow = cs.CreateDataset("CS230").Tables("sp_CostProfit").Rows(0)
+        Assert.Equal(New Decimal() {4, 100, 40, 60}, New Decimal() {CDec(profit("SumQTY")), CDec(profit("SumSaleAMT")), CDec(profit("SumAvgCost")), CDec(profit("Profit"))})
+        Assert.Equal(6D, CDec(cs.CreateDataset("CS220").Tables("CostLedger").Rows(0)("EndQTY")))
+        Assert.Equal(60D, CDec(cs.CreateDataset("CS240").Tables("CostCalProfit").Rows(0)("Profit")))
+    End Sub
+
+    <Fact>
+    Public Sub SalesReports()
+        Documents()
+        Dim dl As New DeliveryReport With {.BegDate = "", .EndDate = ""}
+        Assert.Equal("螺絲", dl.CreateDataSet("DL210").Tables("DeliveryMaster").Rows(0)("ProductName"))
+        Assert.Equal(4D, CDec(dl.CreateDataSet("DL220").Tables("DL220").Rows(0)("SAQty")))
+        Assert.Equal(100D, CDec(dl.CreateDataSet("DL230").Tables("DL230").Rows(0)("SalesAmount")))
+        Assert.Equal(1, dl.CreateDataSet("DL240").Tables("DeliveryMaster").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseReportsWithInvoiceRange()
+        Documents()
+        Dim pr As New PurchaseReport With {.BegDate = "", .EndDate = "", .BegInv = "AA02", .EndInv = "AA02"}
+        Assert.Equal(0, pr.CreateDataSet("PurchaseReport").Tables("PurchaseMaster").Rows.Count)
+        pr = New PurchaseReport With {.BegDate = "", .EndDate = "", .BegInv = "AA01", .EndInv = "AA01"}
+        Assert.Equal("乙", pr.CreateDataSet("PurchaseReport").Tables("PurchaseMaster").Rows(0)("SupplierAttribName"))
+        pr = New PurchaseReport With {.BegDate = "", .EndDate = ""}
+        Assert.Equal(1, pr.CreateDataSet("PurchaseBook").Tables("PurchaseMaster").Rows.Count)
+        Assert.Equal(10D, CDec(pr.CreateDataSet("PR220").Tables("PR220").Rows(0)("PAQty")))
+        Assert.Equal(100D, CDec(pr.CreateDataSet("PR230").Tables("PR230").Rows(0)("PurchaseAmount")))
+        Assert.Equal(2, pr.CreateDataSet("PR240").Tables("PurchaseMaster").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub UsersAndTheirRights()
+        Db.Exec("DELETE FROM UserAuthority DELETE FROM Users DELETE FROM Programs DELETE FROM Modules " &
+                "INSERT INTO Users VALUES ('U1', '林', 'x') INSERT INTO Modules VALUES ('AR', '應收') INSERT INTO Programs VALUES ('AR210', '收款表') INSERT INTO UserAuthority VALUES ('U1', 'AR210', 1)")
+        Assert.Equal(1, New SYReport().CreateDataSet("SY210").Tables("Users").Rows.Count)
+        Assert.Equal("應收", New SYReport().CreateDataSet("SY230").Tables("UserAuthority").Rows(0)("ModuleName"))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingCarriesStockPrepaymentsAndAdvancesForward()
+        Documents()
+        Dim closing As New CSAccounting With {.EndDate = "2024/12/31", .AccountType = "1", .AvgCostType = "0"}
+        Assert.Equal("", closing.CreateDataset())
+        Assert.Equal("2024BG01", Db.Scalar("SELECT PurchaseID FROM PurchaseMaster"))
+        Assert.Equal(6D, CDec(Db.Scalar("SELECT PurchaseQuantity FROM PurchaseDetail")))
+        Assert.Equal(60D, CDec(Db.Scalar("SELECT PurchaseAmount FROM PurchaseDetail")))
+        Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM DeliveryMaster")))
+        Assert.Equal(50D, CDec(Db.Scalar("SELECT Prepaid FROM AccountPayableMaster WHERE PaymentID = '2024BG01'")))
+        Assert.Equal(30D, CDec(Db.Scalar("SELECT Advance FROM AccountReceivableMaster WHERE ReceiveID = '2024BG01'")))
+    End Sub
+End Class
