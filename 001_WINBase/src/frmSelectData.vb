@@ -9,7 +9,6 @@ Public Class frmSelectData
     Private mstrKind As String
     Private mstrOriDataID As String = ""
     Private mstrDataID As String = ""
-    Private mParentForm As Form
 
     Public Sub New(ByVal x As Integer, ByVal y As Integer, ByVal strKey As String)
         MyBase.New()
@@ -22,7 +21,7 @@ Public Class frmSelectData
 
     Public WriteOnly Property SetParentForm() As Form
         Set(ByVal Value As Form)
-            mParentForm = Value
+            Me.Owner = Value
         End Set
     End Property
 
