@@ -49,16 +49,16 @@ Public Module Db
              "DELETE FROM QuotationMaster DELETE FROM Customer DELETE FROM Supplier DELETE FROM Product DELETE FROM SalesMan DELETE FROM Bank")
     End Sub
 
-    ''' <summary>Runs SQL directly, for a test's own rows and checks.</summary>
-    Public Function Exec(ByVal sql As String) As Integer
-        Using cn As New SqlConnection(ConnectionString)
+    ''' <summary>Runs SQL directly, for a test's own rows and checks, on this database or the one given.</summary>
+    Public Function Exec(ByVal sql As String, Optional ByVal database As String = Nothing) As Integer
+        Using cn As New SqlConnection(If(database, ConnectionString))
             cn.Open()
             Return New SqlCommand(sql, cn).ExecuteNonQuery()
         End Using
     End Function
 
-    Public Function Scalar(ByVal sql As String) As Object
-        Using cn As New SqlConnection(ConnectionString)
+    Public Function Scalar(ByVal sql As String, Optional ByVal database As String = Nothing) As Object
+        Using cn As New SqlConnection(If(database, ConnectionString))
             cn.Open()
             Return New SqlCommand(sql, cn).ExecuteScalar()
         End Using
