@@ -541,21 +541,13 @@ Public Class Engine
     Private Function LoadSchema() As Dictionary(Of String, Dictionary(Of String, String))
         If schema IsNot Nothing Then Return schema
         schema = New Dictionary(Of String, Dictionary(Of String, String))
-        Dim tables As New List(Of String)
-        Using rd As SqliteDataReader = Command("SELECT name FROM sqlite_master WHERE type = 'table'", Nothing).ExecuteReader()
+        Using rd As SqliteDataReader = Command("SELECT m.name, p.name, p.type FROM sqlite_master AS m JOIN pragma_table_info(m.name) AS p WHERE m.type = 'table'", Nothing).ExecuteReader()
             While rd.Read()
-                tables.Add(rd.GetString(0))
+                Dim tb As String = rd.GetString(0).ToLower()
+                If Not schema.ContainsKey(tb) Then schema(tb) = New Dictionary(Of String, String)
+                schema(tb)(rd.GetString(1).ToLower()) = rd.GetString(2).ToLower()
             End While
         End Using
-        For Each tb In tables
-            Dim cols As New Dictionary(Of String, String)
-            Using rd As SqliteDataReader = Command("SELECT name, type FROM pragma_table_info(@t)", Nothing, "@t", tb).ExecuteReader()
-                While rd.Read()
-                    cols(rd.GetString(0).ToLower()) = rd.GetString(1).ToLower()
-                End While
-            End Using
-            schema(tb.ToLower()) = cols
-        Next
         Return schema
     End Function
 
