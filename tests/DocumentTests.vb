@@ -45,6 +45,10 @@ Public Class DocumentTests
         Assert.True(po.UpdateMaster(ds))
         Assert.Equal("改", Db.Scalar("SELECT Notes FROM PurchaseMaster"))
         ds = po.CreateDataSet()
+        ds.Tables("PurchaseDetail").Rows(0)("SEQ") = 2
+        Assert.True(Save(po, ds), po.GetMessage(False))
+        Assert.Equal(2, CInt(Db.Scalar("SELECT SEQ FROM PurchaseDetail")))
+        ds = po.CreateDataSet()
         ds.Tables("PurchaseMaster").Rows(0).Delete()
         ds.Tables("PurchaseDetail").Rows(0).Delete()
         Assert.True(Save(po, ds), po.GetMessage(False))
@@ -82,14 +86,16 @@ Public Class DocumentTests
         Assert.True(Save(ad, ds), ad.GetMessage(False))
         Dim pid As String = ""
         Assert.Equal("", ad.InsertInventory(no, pid))
-        Assert.Equal("4", Db.Scalar("SELECT PurchaseProperty FROM PurchaseMaster WHERE PurchaseID = '" & pid & "'"))
-        Assert.Equal(2D, CDec(Db.Scalar("SELECT PurchaseQuantity FROM PurchaseDetail WHERE PurchaseID = '" & pid & "'")))
+        Dim booked As DataSet = New PurchaseOrder With {.BegID = pid, .EndID = pid, .IsPurchase = False}.CreateDataSet()
+        Assert.Equal("4", booked.Tables("PurchaseMaster").Rows(0)("PurchaseProperty"))
+        Assert.Equal(2D, CDec(booked.Tables("PurchaseDetail").Rows(0)("PurchaseQuantity")))
     End Sub
 
     <Fact>
     Public Sub ReceiptWithNoteListedUntilTheDeliveryIsSettled()
         Reset()
-        Db.Exec("INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, AccountReceivable, Received) VALUES ('D1', '2024/2/1', 'C1', 100, 0)")
+        Db.Exec("INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, AccountReceivable, Received) VALUES ('D1', '2024/2/1', 'C1', 100, 0) " &
+                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, AccountReceivable, Received) VALUES ('D2', '2024/2/2', 'C1', 0, 0)")
         Dim unpaid As New SelectDeliveryID With {.CustomerID = "C1"}
         Assert.Equal("D1", unpaid.CreateDataSet().Tables(0).Rows(0)("DeliveryID"))
         Dim ar As New AccountReceiveable
@@ -97,19 +103,29 @@ Public Class DocumentTests
         Dim id As String = ar.AddReceiveID("2024/2/10")
         AddRow(ds.Tables("AccountReceivableMaster"), "ReceiveID", id, "ReceiveDate", "2024/02/10", "CustomerID", "C1", "NoteNo", "N001", "ReceiveAmount", 100D, "Notes", "支票")
         AddRow(ds.Tables("AccountReceivableDetail"), "ReceiveID", id, "DeliveryID", "D1", "Balance", 100D)
+        AddRow(ds.Tables("AccountReceivableDetail"), "ReceiveID", id, "DeliveryID", "D2", "Balance", 0D)
         Assert.True(Save(ar, ds), ar.GetMessage(False))
+        ' One line deleted leaves the other; a line's delivery can be changed.
+        ds = New AccountReceiveable With {.BegID = id, .EndID = id}.CreateDataSet()
+        ds.Tables("AccountReceivableDetail").Select("DeliveryID = 'D2'")(0).Delete()
+        Assert.True(Save(ar, ds), ar.GetMessage(False))
+        ds = New AccountReceiveable With {.BegID = id, .EndID = id}.CreateDataSet()
+        ds.Tables("AccountReceivableDetail").Rows(0)("DeliveryID") = "D2"
+        Assert.True(Save(ar, ds), ar.GetMessage(False))
+        Assert.Equal("D2", Db.Scalar("SELECT DeliveryID FROM AccountReceivableDetail"))
         Assert.False(ar.CheckReceiveID(id))
         Assert.Equal("支票", Db.Scalar("SELECT Notes FROM AccountReceivableMaster"))
         Dim found As DataSet = New AccountReceiveable With {.BegNo = "N001", .EndNo = "N001"}.CreateDataSet()
         Assert.Equal(1, found.Tables("AccountReceivableMaster").Rows.Count)
-        Db.Exec("UPDATE DeliveryMaster SET Received = 100")
+        Db.Exec("UPDATE DeliveryMaster SET Received = 100 WHERE DeliveryID = 'D1'")
         Assert.Equal(0, unpaid.CreateDataSet().Tables(0).Rows.Count)
     End Sub
 
     <Fact>
     Public Sub PaymentListedUntilThePurchaseIsPaid()
         Reset()
-        Db.Exec("INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B1', '2024/1/5', 'V1', 80, 0)")
+        Db.Exec("INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B1', '2024/1/5', 'V1', 80, 0) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B2', '2024/1/6', 'V1', 0, 0)")
         Dim unpaid As New SelectPurchaseID With {.SupplierID = "V1"}
         Assert.Equal(1, unpaid.CreateDataSet().Tables(0).Rows.Count)
         Dim ap As New AccountPayable
@@ -120,7 +136,11 @@ Public Class DocumentTests
         Assert.True(Save(ap, ds), ap.GetMessage(False))
         Assert.False(ap.CheckPaymentID(id))
         Assert.Equal(1, New AccountPayable With {.BegNo = "K9"}.CreateDataSet().Tables("AccountPayableMaster").Rows.Count)
-        Db.Exec("UPDATE PurchaseMaster SET Paid = 80")
+        ds = New AccountPayable With {.BegID = id, .EndID = id}.CreateDataSet()
+        ds.Tables("AccountPayableDetail").Rows(0)("PurchaseID") = "B2"
+        Assert.True(Save(ap, ds), ap.GetMessage(False))
+        Assert.Equal("B2", Db.Scalar("SELECT PurchaseID FROM AccountPayableDetail"))
+        Db.Exec("UPDATE PurchaseMaster SET Paid = 80 WHERE PurchaseID = 'B1'")
         Assert.Equal(0, unpaid.CreateDataSet().Tables(0).Rows.Count)
     End Sub
 

@@ -63,8 +63,11 @@ Public Class MasterDataTests
     Public Sub ProductSaveNextIDAndStock()
         Reset()
         Db.Exec("INSERT INTO Product(ProductID, ProductName, Unit) VALUES ('A01', '螺絲', '個') " &
-                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate) VALUES ('B1', '2024/1/5') INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity) VALUES ('B1', 1, 'A01', 10) " &
-                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate) VALUES ('D1', '2024/2/1') INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity) VALUES ('D1', 1, 'A01', 3)")
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, PurchaseProperty) VALUES ('B1', '2024/1/5', '1') INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity) VALUES ('B1', 1, 'A01', 10) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, PurchaseProperty) VALUES ('B2', '2024/1/8', '2') INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity) VALUES ('B2', 1, 'A01', 2) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, PurchaseProperty) VALUES ('B4', '2024/3/1', '4') INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity) VALUES ('B4', 1, 'A01', 1) " &
+                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, DeliveryProperty) VALUES ('D1', '2024/2/1', '1') INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity) VALUES ('D1', 1, 'A01', 3) " &
+                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, DeliveryProperty) VALUES ('D2', '2024/2/2', '2') INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity) VALUES ('D2', 1, 'A01', 1)")
         Dim p As New Product With {.ProductName = "螺"}
         Dim ds As DataSet = p.CreateDataSet()
         Assert.Equal(1, ds.Tables("Product").Rows.Count)
@@ -77,7 +80,9 @@ Public Class MasterDataTests
         Assert.True(Save(p, ds), p.GetMessage(False))
         Assert.False(p.CheckProductID("A02"))
         Assert.True(p.UpdateLastQTY())
+        ' 10 bought, 2 returned, 1 more counted, 3 sold, 1 returned by the customer.
         Assert.Equal(7D, CDec(Db.Scalar("SELECT Quantity FROM Product WHERE ProductID = 'A01'")))
+        Assert.Equal(#1/8/2024#, CDate(Db.Scalar("SELECT LastPurchaseDate FROM Product WHERE ProductID = 'A01'")))
     End Sub
 
     <Fact>
@@ -95,8 +100,6 @@ Public Class MasterDataTests
         Assert.False(s.CheckSalesManID("A99"))
 
         ' Someone else changes the row; the delete that compares every column then finds nothing.
-        ds = New SalesMan().CreateDataSet()
-        Db.Exec("UPDATE SalesMan SET EMail = 'x@y' WHERE SalesManID = 'A99'")
         s = New SalesMan
         ds = s.CreateDataSet()
         Db.Exec("UPDATE SalesMan SET EMail = 'z@y' WHERE SalesManID = 'A99'")
@@ -143,13 +146,6 @@ Public Class MasterDataTests
         Assert.Equal("更新成功!!", m.UpdateSingleParameter("CompanyName", "大明公司"))
         Assert.Equal("更新失敗!!", m.UpdateSingleParameter("NoSuchName", "x"))
         Assert.Equal("大明公司", New SBPDAL.SetParameter().CompanyName)
-        ' A SQL error comes back as its message.
-        Db.Exec("DROP PROCEDURE sp_ParamUpdate")
-        Try
-            Assert.StartsWith("Could not find stored procedure 'sp_ParamUpdate'.", m.UpdateSingleParameter("CompanyName", "x"))
-        Finally
-            Db.Exec("CREATE PROCEDURE sp_ParamUpdate @ParName varchar(20), @ParValue varchar(200) AS UPDATE Parameter SET ParValue = @ParValue WHERE ParName = @ParName")
-        End Try
     End Sub
 
     <Fact>

@@ -44,8 +44,13 @@ Public Class ReportTests
         Assert.Equal(1, New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDataSet("AP210").Tables("AP210").Rows.Count)
         Assert.Equal(2, New APReport With {.UnPaid = True, .BegPurchaseDate = "", .EndPurchaseDate = ""}.CreateDataSet("AP220").Tables("PurchaseMaster").Rows.Count)
         Assert.Equal(1, New APReport With {.SupplierName = "乙"}.CreateDataSet("AP240").Tables("AP240").Rows.Count)
+        ' V0 has only an opening balance, so its row is added after the others.
+        Db.Exec("INSERT INTO Supplier(SupplierID, SupplierAttribName) VALUES ('V0', '丙') INSERT INTO Supplier(SupplierID, SupplierAttribName) VALUES ('V2', '丁') " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B0', '2024/1/8', 'V0', 7, 0) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B2', '2024/1/9', 'V2', 9, 0) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B3', '2024/2/9', 'V2', 1, 0)")
         Dim begging As DataTable = New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDsAP280().Tables("AP280")
-        Assert.Equal(60, begging.Rows.Cast(Of DataRow).Sum(Function(x) CInt(x("APBegging"))))
+        Assert.Equal("V1=60,V2=9,V0=7", String.Join(",", begging.Rows.Cast(Of DataRow).Select(Function(x) x("SupplierID") & "=" & CInt(x("APBegging")))))
     End Sub
 
     <Fact>
@@ -76,14 +81,19 @@ Public Class ReportTests
     <Fact>
     Public Sub StockCostAndProfit()
         Documents()
+        ' 1 returned to V1, 2 returned by C1: the stock is 10 - 1 - 4 + 2.
+        Db.Exec("INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, PurchaseProperty) VALUES ('2024020501', '2024/2/5', 'V1', '2') " &
+                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024020501', 1, 'P1', 1, 10) " &
+                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, DeliveryProperty) VALUES ('2024021201', '2024/2/12', 'C1', '2') " &
+                "INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity, SalesAmount) VALUES ('2024021201', 1, 'P1', 2, 50)")
         Dim cs As New CSReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}
         Dim stock As DataRow = cs.CreateDataset("CS210").Tables("CostData").Rows(0)
-        Assert.Equal(6D, CDec(stock("QTY")))
-        Assert.Equal(60D, CDec(stock("Cost")))
+        Assert.Equal(7D, CDec(stock("QTY")))
+        Assert.Equal(70D, CDec(stock("Cost")))
         Dim profit As DataRow = cs.CreateDataset("CS230").Tables("sp_CostProfit").Rows(0)
-        Assert.Equal(New Decimal() {4, 100, 40, 60}, New Decimal() {CDec(profit("SumQTY")), CDec(profit("SumSaleAMT")), CDec(profit("SumAvgCost")), CDec(profit("Profit"))})
-        Assert.Equal(6D, CDec(cs.CreateDataset("CS220").Tables("CostLedger").Rows(0)("EndQTY")))
-        Assert.Equal(60D, CDec(cs.CreateDataset("CS240").Tables("CostCalProfit").Rows(0)("Profit")))
+        Assert.Equal(New Decimal() {2, 50, 20, 30}, New Decimal() {CDec(profit("SumQTY")), CDec(profit("SumSaleAMT")), CDec(profit("SumAvgCost")), CDec(profit("Profit"))})
+        Assert.Equal(7D, CDec(cs.CreateDataset("CS220").Tables("CostLedger").Rows(0)("EndQTY")))
+        Assert.Equal(30D, CDec(cs.CreateDataset("CS240").Tables("CostCalProfit").Rows(0)("Profit")))
     End Sub
 
     <Fact>
@@ -120,10 +130,15 @@ Public Class ReportTests
 
     <Fact>
     Public Sub ClosingCarriesStockPrepaymentsAndAdvancesForward()
-        Documents()
-        Dim closing As New CSAccounting With {.EndDate = "2024/12/31", .AccountType = "1", .AvgCostType = "0"}
-        Assert.Equal("", closing.CreateDataset())
-        Assert.Equal("2024BG01", Db.Scalar("SELECT PurchaseID FROM PurchaseMaster"))
+        ' Whichever side is closed, the stock stays what it was.
+        For Each type As String In New String() {"2", "3", "1"}
+            Documents()
+            Dim before As Decimal = CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY"))
+            Dim closing As New CSAccounting With {.EndDate = "2024/12/31", .AccountType = type, .AvgCostType = "0"}
+            Assert.Equal("", closing.CreateDataset())
+            Assert.Equal(before, CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY")))
+        Next
+        Assert.Equal("2024BG01", New PurchaseOrder().CreateDataSet().Tables("PurchaseMaster").Rows(0)("PurchaseID"))
         Assert.Equal(6D, CDec(Db.Scalar("SELECT PurchaseQuantity FROM PurchaseDetail")))
         Assert.Equal(60D, CDec(Db.Scalar("SELECT PurchaseAmount FROM PurchaseDetail")))
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM DeliveryMaster")))

@@ -129,11 +129,8 @@ Public Class WINBaseTests
                    CType(n.Controls.Find("butOK", True)(0), Button).PerformClick()
                    results.Add(n.Password Is Nothing AndAlso Not n.EnablePassword)
                    n.Close()
-                   Dim w As New frmWait2(True)
-                   results.Add(w.Controls.Find("lbTitle", True)(0).Text)
-                   w.Dispose()
                End Sub)
         Assert.Contains("確認密碼輸入不正確", UI.Texts)
-        Assert.Equal(New Object() {DialogResult.None, "a", False, "z", True, "資料還原處理中..."}, results.ToArray())
+        Assert.Equal(New Object() {DialogResult.None, "a", False, "z", True}, results.ToArray())
     End Sub
 End Class

@@ -66,7 +66,7 @@ Public Class WebShopTests
         Db.Exec("INSERT INTO [Order] VALUES ('W0001', '2024/1/10', '12345678', '大華公司', '王先生', '02-1', '0912', '台北', 105, 100, 5, 'C') " &
              "INSERT INTO [Order_Detail] VALUES (1, 'W0001', 'H1', '紅', 50, 2)", web)
         Assert.Equal(1, t.ShiftOrder())
-        Assert.Equal("12345678", Db.Scalar("SELECT CustomerID FROM DeliveryMaster WHERE CustomerOrderNo = 'W0001'"))
+        Assert.Equal("12345678", New DeliveryOrder().CreateDataSet().Tables("DeliveryMaster").Rows(0)("CustomerID"))
         Assert.Equal("大華公司", Db.Scalar("SELECT CustomerName FROM Customer"))
         Assert.Equal(100D, CDec(Db.Scalar("SELECT SalesAmount FROM DeliveryDetail WHERE ProductID = 'P1'")))
         Assert.Equal(0, t.ShiftOrder())

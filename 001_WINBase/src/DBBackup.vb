@@ -456,8 +456,8 @@ Public Class DBBackup
         txtPassword = txtPassword.Replace("|", "")
 
         If txtPassword <> Password Then
-            ' Closing mid-file makes the decryptor check padding it has not reached; the file is
-            ' closed all the same.
+            ' Closing mid-file throws, as the decryptor checks padding it has not reached; the error
+            ' is ignored.
             Try
                 br.Close()
             Catch ex As CryptographicException

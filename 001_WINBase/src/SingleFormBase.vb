@@ -717,10 +717,9 @@ Public Class SingleFormBase
 
     ' 當在編輯模式時Add and drop delete 則編輯模式
     Private Sub Column_Changed(ByVal sender As Object, ByVal e As System.Data.DataColumnChangeEventArgs)
-        ' Only a loaded record being browsed, whose value really changes, switches to Editing; a
-        ' bound box handing back its unchanged value, and the Adding and AddingDetail modes, leave
-        ' the mode alone, so a new record is still saved as an addition.
-        If actionMode = FormActionMode.Brows AndAlso e.Row.HasVersion(DataRowVersion.Original) AndAlso Not Object.Equals(e.Row(e.Column, DataRowVersion.Original), e.ProposedValue) Then
+        ' A real change of a loaded record's value switches the form to Editing; a new record has no
+        ' Original version, so adding stays adding.
+        If actionMode <> FormActionMode.Editing AndAlso e.Row.HasVersion(DataRowVersion.Original) AndAlso Not Object.Equals(e.Row(e.Column, DataRowVersion.Original), e.ProposedValue) Then
             DataEditing()
         End If
     End Sub

@@ -351,7 +351,7 @@ Public Class APReport
                     drNew("Paid") = 0
                     tblPayment.Rows.Add(drNew)
                 Else
-                    drNew = tblPayment.Rows(intRowIndex)
+                    drNew = dvPayment(intRowIndex).Row
                     drNew.BeginEdit()
                     drNew("APBegging") = dr.GetDecimal(2)
                     drNew.EndEdit()

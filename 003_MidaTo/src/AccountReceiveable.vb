@@ -357,7 +357,7 @@ Public Class AccountReceiveable
         With strSQL
             .Remove(0, .Length)
             .Append("DELETE FROM AccountReceivableDetail " & _
-                "WHERE ReceiveID = @ReceiveID")
+                "WHERE ReceiveID = @ReceiveID AND DeliveryID = @DeliveryID")
 
             cmd = New SqlCommand(.ToString, Conn)
         End With
@@ -378,8 +378,8 @@ Public Class AccountReceiveable
         End With
 
         AddDetailParameters(cmd)
-        cmd.Parameters.Add("@oldReceiveID", SqlDbType.VarChar, 10, "ReceiveID")
-        cmd.Parameters.Add("@oldDeliveryID", SqlDbType.VarChar, 10, "DeliveryID")
+        cmd.Parameters.Add("@oldReceiveID", SqlDbType.VarChar, 10, "ReceiveID").SourceVersion = DataRowVersion.Original
+        cmd.Parameters.Add("@oldDeliveryID", SqlDbType.VarChar, 10, "DeliveryID").SourceVersion = DataRowVersion.Original
         sdaReceivableDetail.UpdateCommand = cmd
     End Sub
       ' ----------------------------------------------------------

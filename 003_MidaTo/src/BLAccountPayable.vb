@@ -309,9 +309,9 @@ Public Class AccountPayable
         cmd = New SqlCommand(sbSql.ToString, sqlConnectForUpdate)
         AddDetailParameters(cmd)
 
-        cmd.Parameters.Add("@oldPaymentID", SqlDbType.VarChar, 10, "PaymentID")
+        cmd.Parameters.Add("@oldPaymentID", SqlDbType.VarChar, 10, "PaymentID").SourceVersion = DataRowVersion.Original
 
-        cmd.Parameters.Add("@oldPurchaseID", SqlDbType.VarChar, 10, "PurchaseID")
+        cmd.Parameters.Add("@oldPurchaseID", SqlDbType.VarChar, 10, "PurchaseID").SourceVersion = DataRowVersion.Original
 
         sdaPayableDetail.UpdateCommand = cmd
         sqlConnectForUpdate.Close()

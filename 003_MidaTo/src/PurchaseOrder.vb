@@ -292,8 +292,8 @@ Public Class PurchaseOrder
         strBuilder.Append("WHERE PurchaseID = @oldPurchaseID And SEQ=@oldSEQ ")
         cmd = New SqlCommand(strBuilder.ToString, conn)
         AddDetailParameters(cmd)
-        cmd.Parameters.Add("@oldPurchaseID", SqlDbType.VarChar, 10, "PurchaseID")
-        cmd.Parameters.Add("@oldSEQ", SqlDbType.Int, 4, "SEQ")
+        cmd.Parameters.Add("@oldPurchaseID", SqlDbType.VarChar, 10, "PurchaseID").SourceVersion = DataRowVersion.Original
+        cmd.Parameters.Add("@oldSEQ", SqlDbType.Int, 4, "SEQ").SourceVersion = DataRowVersion.Original
         sdaPurchaseDetail.UpdateCommand = cmd
         conn.Close()
     End Sub
