@@ -17,8 +17,6 @@ Public Class SelectData
                 strSQL = "SELECT SupplierID, SupplierAttribName FROM Supplier ORDER BY SupplierID"
             Case "ProductID"
                 strSQL = "SELECT ProductID, ProductName FROM Product ORDER BY ProductID"
-            Case "BankID"
-                strSQL = "SELECT BankID, BankAttribName FROM Bank ORDER BY BankID"
             Case "PurchaseID"
                 strSQL = "SELECT PurchaseID, CONVERT(varchar, PurchaseDate, 111) AS PurchaseDate FROM PurchaseMaster ORDER BY PurchaseID"
             Case "DeliveryID"
