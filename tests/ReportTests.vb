@@ -62,7 +62,9 @@ Public Class ReportTests
         Assert.Equal(New Decimal() {0, 0, 60, 0, 0, 60}, New Decimal() {CDec(aging("AR0030")), CDec(aging("AR3160")), CDec(aging("AR6190")), CDec(aging("AR9120")), CDec(aging("AR1200")), CDec(aging("ARBalance"))})
         Dim ar As New ARReport With {.BegDate = "", .EndDate = ""}
         Assert.Equal(1, ar.CreateDataSet("AR210").Tables("AR210").Rows.Count)
-        Assert.Equal(1, New ARReport With {.BegDeliveryDate = "", .EndDeliveryDate = "", .UnReceive = True}.CreateDataSet("AR221").Tables("AR221").Rows.Count)
+        Dim lines As DataTable = New ARReport With {.BegDeliveryDate = "", .EndDeliveryDate = "", .UnReceive = True}.CreateDataSet("AR221").Tables("AR221")
+        Assert.Equal("P1", lines.Rows.Cast(Of DataRow).Single()("ProductID"))
+        Assert.True(lines.Columns.Contains("Notes"))
         Assert.Equal(1, New ARReport().CreateDataSet("AR240").Tables("AR240").Rows.Count)
         Assert.Equal(20D, CDec(New ARReport().CreateDsAR290().Tables("AR290").Rows(0)("AboveAMT")))
     End Sub
@@ -81,19 +83,24 @@ Public Class ReportTests
     <Fact>
     Public Sub StockCostAndProfit()
         Documents()
-        ' 1 returned to V1, 2 returned by C1: the stock is 10 - 1 - 4 + 2.
+        ' 2 returned to V1, 2 bought at 12.5, 1 returned by C1: the stock is 10 - 2 + 2 - 4 + 1, at
+        ' February's average cost 12.5.
         Db.Exec("INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, PurchaseProperty) VALUES ('2024020501', '2024/2/5', 'V1', '2') " &
-                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024020501', 1, 'P1', 1, 10) " &
+                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024020501', 1, 'P1', 2, 20) " &
+                "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, PurchaseProperty) VALUES ('2024020601', '2024/2/6', 'V1', '1') " &
+                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024020601', 1, 'P1', 2, 25) " &
                 "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, DeliveryProperty) VALUES ('2024021201', '2024/2/12', 'C1', '2') " &
-                "INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity, SalesAmount) VALUES ('2024021201', 1, 'P1', 2, 50)")
+                "INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID, SalesQuantity, SalesAmount) VALUES ('2024021201', 1, 'P1', 1, 25)")
         Dim cs As New CSReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}
         Dim stock As DataRow = cs.CreateDataset("CS210").Tables("CostData").Rows(0)
         Assert.Equal(7D, CDec(stock("QTY")))
-        Assert.Equal(70D, CDec(stock("Cost")))
-        Dim profit As DataRow = cs.CreateDataset("CS230").Tables("sp_CostProfit").Rows(0)
-        Assert.Equal(New Decimal() {2, 50, 20, 30}, New Decimal() {CDec(profit("SumQTY")), CDec(profit("SumSaleAMT")), CDec(profit("SumAvgCost")), CDec(profit("Profit"))})
+        Assert.Equal(87.5D, CDec(stock("Cost")))
+        Dim profits As DataSet = cs.CreateDataset("CS230")
+        Dim profit As DataRow = profits.Tables("sp_CostProfit").Rows(0)
+        Assert.Equal(New Decimal() {3, 75, 37.5D, 37.5D}, New Decimal() {CDec(profit("SumQTY")), CDec(profit("SumSaleAMT")), CDec(profit("SumAvgCost")), CDec(profit("Profit"))})
+        Call New dsCS230().Merge(profits)
         Assert.Equal(7D, CDec(cs.CreateDataset("CS220").Tables("CostLedger").Rows(0)("EndQTY")))
-        Assert.Equal(30D, CDec(cs.CreateDataset("CS240").Tables("CostCalProfit").Rows(0)("Profit")))
+        Assert.Equal(37.5D, CDec(cs.CreateDataset("CS240").Tables("CostCalProfit").Rows(0)("Profit")))
     End Sub
 
     <Fact>
@@ -133,14 +140,17 @@ Public Class ReportTests
         ' Whichever side is closed, the stock stays what it was.
         For Each type As String In New String() {"2", "3", "1"}
             Documents()
+            Db.Exec("INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024020301', 1, 'P1', 4, 49)")
             Dim before As Decimal = CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY"))
             Dim closing As New CSAccounting With {.EndDate = "2024/12/31", .AccountType = type, .AvgCostType = "0"}
             Assert.Equal("", closing.CreateDataset())
             Assert.Equal(before, CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY")))
         Next
         Assert.Equal("2024BG01", New PurchaseOrder().CreateDataSet().Tables("PurchaseMaster").Rows(0)("PurchaseID"))
-        Assert.Equal(6D, CDec(Db.Scalar("SELECT PurchaseQuantity FROM PurchaseDetail")))
-        Assert.Equal(60D, CDec(Db.Scalar("SELECT PurchaseAmount FROM PurchaseDetail")))
+        ' 10 left at February's average cost 12.25: 122.5, stored in decimal(13,0) as 123.
+        Assert.Equal(10D, CDec(Db.Scalar("SELECT PurchaseQuantity FROM PurchaseDetail")))
+        Assert.Equal(123D, CDec(Db.Scalar("SELECT PurchaseAmount FROM PurchaseDetail")))
+        Assert.Equal(12.25D, CDec(Db.Scalar("SELECT PurchaseUnitPrice FROM PurchaseDetail")))
         Assert.Equal(0, CInt(Db.Scalar("SELECT COUNT(*) FROM DeliveryMaster")))
         Assert.Equal(50D, CDec(Db.Scalar("SELECT Prepaid FROM AccountPayableMaster WHERE PaymentID = '2024BG01'")))
         Assert.Equal(30D, CDec(Db.Scalar("SELECT Advance FROM AccountReceivableMaster WHERE ReceiveID = '2024BG01'")))

@@ -64,7 +64,13 @@ Public Class WINBaseTests
         Assert.True(b.BackupDataBase("SBP", file, False, ""))
         Assert.True(IO.File.Exists(file & ".HDB"))
         Db.Exec("DELETE FROM Customer")
-        Assert.Equal(1, b.RestoreDataBase("SBP", file & ".HDB", False, ""))
+        ' A client that has just disconnected is no longer a session to KILL.
+        For i As Integer = 1 To 10
+            Using cn As New SqlClient.SqlConnection(Db.ConnectionString & ";Pooling=false")
+                cn.Open()
+            End Using
+            Assert.Equal(1, b.RestoreDataBase("SBP", file & ".HDB", False, ""))
+        Next
         SqlClient.SqlConnection.ClearAllPools()
         Assert.Equal("K1", Db.Scalar("SELECT CustomerID FROM Customer"))
     End Sub

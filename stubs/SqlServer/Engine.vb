@@ -12,6 +12,8 @@ Public Class Engine
         Public Type As String = "varchar"
         Public Value As Object
         Public Output As Boolean
+        ''' <summary>Sent as "default": SqlClient's parameter whose Value is Nothing.</summary>
+        Public Missing As Boolean
     End Class
 
     Private Class ReturnSignal
@@ -61,6 +63,7 @@ Public Class Engine
             If name.ToLower() = "sp_executesql" Then
                 Dim vars As New Dictionary(Of String, Variable)(StringComparer.OrdinalIgnoreCase)
                 For Each a In args.Skip(2)
+                    If a.Missing Then Throw New SqlError(8178, "The parameterized query '(" & CStr(args(1).Value) & ")" & CStr(args(0).Value) & "' expects the parameter '" & a.Name & "', which was not supplied.")
                     vars(a.Name) = a
                 Next
                 RunText(CStr(args(0).Value), vars)
@@ -350,7 +353,7 @@ Public Class Engine
                 cols(5).Kind = ColKind.NVarChar
                 Dim rows As New List(Of Object())
                 SyncLock Program.Sessions
-                    For Each x In Program.Sessions.OrderBy(Function(y) y.Spid)
+                    For Each x In Program.Sessions.Where(Function(y) y.Connected).OrderBy(Function(y) y.Spid)
                         rows.Add(New Object() {CLng(x.Spid), 0L, x.Status, x.LoginName, x.HostName, "0", x.Database, If(x Is s, "SELECT", "AWAITING COMMAND"), 0L})
                     Next
                 End SyncLock
@@ -372,7 +375,7 @@ Public Class Engine
                 Dim v As New Variable With {.Name = p.VariableName.Value, .Type = TypeText(p.DataType)}
                 Dim arg As Variable = args.FirstOrDefault(Function(a) a.Name IsNot Nothing AndAlso String.Equals(a.Name, v.Name, StringComparison.OrdinalIgnoreCase))
                 If arg Is Nothing AndAlso i < args.Count AndAlso args(i).Name Is Nothing Then arg = args(i)
-                If arg IsNot Nothing Then
+                If arg IsNot Nothing AndAlso Not arg.Missing Then
                     v.Value = Coerce(arg.Value, v.Type)
                 ElseIf p.Value IsNot Nothing Then
                     v.Value = Coerce(Evaluate(p.Value, vars), v.Type)
@@ -472,10 +475,11 @@ Public Class Engine
                     Dim bt As Object = info.Rows(i)("BaseTableName"), bc As Object = info.Rows(i)("BaseColumnName")
                     If Not IsDBNull(bt) AndAlso Not IsDBNull(bc) Then declared = DeclaredType(CStr(bt), CStr(bc))
                     If declared Is Nothing AndAlso qs IsNot Nothing AndAlso qs.SelectElements.Count = rd.FieldCount AndAlso TypeOf qs.SelectElements(i) Is SelectScalarExpression Then
-                        declared = Hint(CType(qs.SelectElements(i), SelectScalarExpression).Expression)
+                        declared = Hint(CType(qs.SelectElements(i), SelectScalarExpression).Expression, qs)
                     End If
                     Dim c As Col = If(declared Is Nothing, FromValues(rows, i), FromDeclared(declared))
-                    c.Name = rd.GetName(i)
+                    ' SQLite numbers a repeated name in a parenthesized join ("ProductID:1"); SQL Server does not.
+                    c.Name = Regex.Replace(rd.GetName(i), ":\d+$", "")
                     cols.Add(c)
                 Next
             End Using
@@ -499,42 +503,87 @@ Public Class Engine
         DoneStatement(&HC1, rows.Count)
     End Sub
 
-    ''' <summary>The declared type of an expression column: its cast, COUNT, or the numeric or date column it aggregates.</summary>
-    Private Function Hint(ByVal e As ScalarExpression) As String
+    ''' <summary>
+    ''' The type of an expression column, worked out from the query's own tables and expressions:
+    ''' casts, COUNT, the columns of the tables and derived tables in its FROM clause, and decimal
+    ''' arithmetic with SQL Server's scales (the sum for * up to 6, the larger for + and -, at least 6
+    ''' for /).
+    ''' </summary>
+    Private Function Hint(ByVal e As ScalarExpression, ByVal qs As QuerySpecification) As String
         If TypeOf e Is ConvertCall Then Return TypeText(CType(e, ConvertCall).DataType)
         If TypeOf e Is CastCall Then Return TypeText(CType(e, CastCall).DataType)
+        If TypeOf e Is IntegerLiteral Then Return "int"
+        If TypeOf e Is NumericLiteral Then
+            Dim v As String = CType(e, NumericLiteral).Value
+            Return "decimal(38," & If(v.Contains("."), v.Length - v.IndexOf("."c) - 1, 0) & ")"
+        End If
         If TypeOf e Is FunctionCall Then
             Dim f As FunctionCall = CType(e, FunctionCall)
             Select Case f.FunctionName.Value.ToUpper()
                 Case "COUNT" : Return "int"
                 Case "GETDATE" : Return "datetime"
                 Case "SUM", "MIN", "MAX", "AVG", "ISNULL", "ROUND", "ABS"
-                    If f.Parameters.Count > 0 Then Return Hint(f.Parameters(0))
+                    If f.Parameters.Count > 0 Then Return Hint(f.Parameters(0), qs)
             End Select
             Return Nothing
         End If
-        If TypeOf e Is ParenthesisExpression Then Return Hint(CType(e, ParenthesisExpression).Expression)
+        If TypeOf e Is ParenthesisExpression Then Return Hint(CType(e, ParenthesisExpression).Expression, qs)
+        If TypeOf e Is UnaryExpression Then Return Hint(CType(e, UnaryExpression).Expression, qs)
+        If TypeOf e Is NullIfExpression Then Return Hint(CType(e, NullIfExpression).FirstExpression, qs)
+        If TypeOf e Is ScalarSubquery Then
+            Dim inner As QuerySpecification = TryCast(CType(e, ScalarSubquery).QueryExpression, QuerySpecification)
+            If inner Is Nothing OrElse Not TypeOf inner.SelectElements(0) Is SelectScalarExpression Then Return Nothing
+            Return Hint(CType(inner.SelectElements(0), SelectScalarExpression).Expression, inner)
+        End If
         If TypeOf e Is ColumnReferenceExpression Then
             Dim ids = CType(e, ColumnReferenceExpression).MultiPartIdentifier
-            If ids Is Nothing Then Return Nothing
-            Dim name As String = ids.Identifiers.Last().Value.ToLower()
-            For Each tb In LoadSchema().Values
-                If tb.ContainsKey(name) Then Return tb(name)
-            Next
-            Return Nothing
+            If ids Is Nothing OrElse qs Is Nothing OrElse qs.FromClause Is Nothing Then Return Nothing
+            Return SourceType(qs.FromClause.TableReferences, If(ids.Count > 1, ids.Identifiers(ids.Count - 2).Value, Nothing), ids.Identifiers.Last().Value)
         End If
         If TypeOf e Is BinaryExpression Then
             Dim b As BinaryExpression = CType(e, BinaryExpression)
-            Dim l As String = Hint(b.FirstExpression), r As String = Hint(b.SecondExpression)
-            For Each h In New String() {l, r}
-                If h IsNot Nothing AndAlso Regex.IsMatch(h, "^(decimal|numeric|money)") Then Return h
-            Next
-            Return If(l, r)
+            Dim l As String = Hint(b.FirstExpression, qs), r As String = Hint(b.SecondExpression, qs)
+            Dim isDec = Function(h As String) h IsNot Nothing AndAlso Regex.IsMatch(h, "^(decimal|numeric|money)")
+            If Not isDec(l) AndAlso Not isDec(r) Then Return If(l, r)
+            Dim sl As Integer = If(isDec(l), FromDeclared(l).Scale, 0), sr As Integer = If(isDec(r), FromDeclared(r).Scale, 0)
+            Select Case b.BinaryExpressionType
+                Case BinaryExpressionType.Multiply : Return "decimal(38," & Math.Min(sl + sr, Math.Max(6, Math.Max(sl, sr))) & ")"
+                Case BinaryExpressionType.Divide : Return "decimal(38," & Math.Max(6, sl) & ")"
+                Case Else : Return "decimal(38," & Math.Max(sl, sr) & ")"
+            End Select
         End If
         If TypeOf e Is SearchedCaseExpression Then
             Dim c As SearchedCaseExpression = CType(e, SearchedCaseExpression)
-            Return If(Hint(c.WhenClauses(0).ThenExpression), Hint(c.ElseExpression))
+            Return If(Hint(c.WhenClauses(0).ThenExpression, qs), Hint(c.ElseExpression, qs))
         End If
+        Return Nothing
+    End Function
+
+    ''' <summary>The type of a column of the tables and derived tables in a FROM clause, qualified by a table name or alias or not.</summary>
+    Private Function SourceType(ByVal refs As IEnumerable(Of TableReference), ByVal qualifier As String, ByVal column As String) As String
+        Dim same = Function(a As String, b As String) String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
+        For Each src In refs
+            Dim found As String = Nothing
+            If TypeOf src Is JoinTableReference Then
+                Dim j As JoinTableReference = CType(src, JoinTableReference)
+                found = SourceType(New TableReference() {j.FirstTableReference, j.SecondTableReference}, qualifier, column)
+            ElseIf TypeOf src Is JoinParenthesisTableReference Then
+                found = SourceType(New TableReference() {CType(src, JoinParenthesisTableReference).Join}, qualifier, column)
+            ElseIf TypeOf src Is NamedTableReference Then
+                Dim n As NamedTableReference = CType(src, NamedTableReference)
+                If qualifier Is Nothing OrElse same(qualifier, n.SchemaObject.BaseIdentifier.Value) OrElse (n.Alias IsNot Nothing AndAlso same(qualifier, n.Alias.Value)) Then found = DeclaredType(n.SchemaObject.BaseIdentifier.Value, column)
+            ElseIf TypeOf src Is QueryDerivedTable Then
+                Dim d As QueryDerivedTable = CType(src, QueryDerivedTable)
+                Dim inner As QuerySpecification = TryCast(d.QueryExpression, QuerySpecification)
+                If inner IsNot Nothing AndAlso (qualifier Is Nothing OrElse same(qualifier, d.Alias.Value)) Then
+                    For Each el In inner.SelectElements.OfType(Of SelectScalarExpression)()
+                        Dim name As String = If(el.ColumnName IsNot Nothing, el.ColumnName.Value, If(TypeOf el.Expression Is ColumnReferenceExpression, CType(el.Expression, ColumnReferenceExpression).MultiPartIdentifier.Identifiers.Last().Value, Nothing))
+                        If same(name, column) Then Return Hint(el.Expression, inner)
+                    Next
+                End If
+            End If
+            If found IsNot Nothing Then Return found
+        Next
         Return Nothing
     End Function
 
@@ -822,11 +871,18 @@ Public Class Engine
                 parts.Add("CHECK (" & T(CType(c, CheckConstraintDefinition).CheckCondition) & ")")
             End If
         Next
+        Dim table As String = ct.SchemaObjectName.BaseIdentifier.Value
         Try
-            Command("CREATE TABLE """ & ct.SchemaObjectName.BaseIdentifier.Value & """ (" & String.Join(", ", parts) & ")", Nothing).ExecuteNonQuery()
+            Command("CREATE TABLE """ & table & """ (" & String.Join(", ", parts) & ")", Nothing).ExecuteNonQuery()
         Catch ex As SqliteException
             Throw ToSqlError(ex)
         End Try
+        ' A decimal column stores its value rounded to its scale, half away from zero.
+        Dim scaled As List(Of String) = ct.Definition.ColumnDefinitions.Where(Function(cd) Regex.IsMatch(TypeText(cd.DataType), "^(decimal|numeric)")) _
+            .Select(Function(cd) """" & cd.ColumnIdentifier.Value & """ = tsql_scale(""" & cd.ColumnIdentifier.Value & """, " & FromDeclared(TypeText(cd.DataType)).Scale & ")").ToList()
+        For Each ev In If(scaled.Count = 0, New String() {}, New String() {"INSERT", "UPDATE"})
+            Command("CREATE TRIGGER ""__" & table & "_" & ev & """ AFTER " & ev & " ON """ & table & """ BEGIN UPDATE """ & table & """ SET " & String.Join(", ", scaled) & " WHERE rowid = NEW.rowid; END", Nothing).ExecuteNonQuery()
+        Next
         schema = Nothing
     End Sub
 
@@ -900,7 +956,7 @@ Public Class Engine
         Dim source As String = DiskPath(file)
         If Not IO.File.Exists(source) Then Throw New SqlError(3201, "Cannot open backup device '" & file & "'. Operating system error 2(The system cannot find the file specified.).")
         SyncLock Program.Sessions
-            If Program.Sessions.Any(Function(x) x IsNot s AndAlso String.Equals(x.Database, db, StringComparison.OrdinalIgnoreCase)) Then
+            If Program.Sessions.Any(Function(x) x IsNot s AndAlso x.Connected AndAlso String.Equals(x.Database, db, StringComparison.OrdinalIgnoreCase)) Then
                 Throw New SqlError(3101, "Exclusive access could not be obtained because the database is in use.")
             End If
         End SyncLock

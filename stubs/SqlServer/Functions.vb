@@ -25,6 +25,7 @@ Public Module Functions
         c.CreateFunction(Of Object, Object, Object, Object)("tsql_datediff", AddressOf DateDiff_, True)
         c.CreateFunction(Of Object, Object)("tsql_floor", Function(v) If(IsNull(v), Nothing, CObj(Math.Floor(CDbl(Engine.ToNumber(v))))), True)
         c.CreateFunction(Of Object, Object)("tsql_ceiling", Function(v) If(IsNull(v), Nothing, CObj(Math.Ceiling(CDbl(Engine.ToNumber(v))))), True)
+        c.CreateFunction(Of Object, Object, Object)("tsql_scale", Function(v, n) If(TypeOf v Is Double, CObj(CDbl(Math.Round(CDec(v), CInt(n), MidpointRounding.AwayFromZero))), v), True)
     End Sub
 
     ''' <summary>"+": text joins text, otherwise numbers add; NULL gives NULL.</summary>

@@ -18,6 +18,17 @@ Public Class Session
         Spid = id
     End Sub
 
+    ''' <summary>False once the client has closed its end, even before this session has read that.</summary>
+    Public ReadOnly Property Connected() As Boolean
+        Get
+            Try
+                Return Not (client.Client.Poll(0, SelectMode.SelectRead) AndAlso client.Client.Available = 0)
+            Catch ex As Exception
+                Return False
+            End Try
+        End Get
+    End Property
+
     Public Sub Kill()
         Try
             client.Close()
@@ -175,7 +186,7 @@ Public Class Session
             Dim flags As Integer = r.B()
             Dim tn As String = ""
             Dim v As Object = r.TypedValue(tn)
-            args.Add(New Engine.Variable With {.Name = pname, .Type = tn, .Value = v, .Output = (flags And 1) = 1})
+            args.Add(New Engine.Variable With {.Name = pname, .Type = tn, .Value = v, .Output = (flags And 1) = 1, .Missing = (flags And 2) = 2})
         End While
         Status = "runnable"
         Dim ex As New Engine(Me, w)
