@@ -72,7 +72,14 @@ Public Class RecordFormTests
     <Fact>
     Public Sub UnregisteredCopyStopsAddingPastAThousandRecords()
         Db.Clear()
-        Db.Exec("DECLARE @i int SET @i = 0 WHILE @i < 1001 BEGIN INSERT INTO Customer(CustomerID) VALUES (CONVERT(varchar, 10000 + @i)) SET @i = @i + 1 END")
+        Dim c As New MidaTo.Customer
+        Dim ds As DataSet = c.CreateDataSet()
+        For i As Integer = 10000 To 11000
+            Dim r As DataRow = ds.Tables(0).NewRow()
+            r("CustomerID") = i.ToString()
+            ds.Tables(0).Rows.Add(r)
+        Next
+        Assert.True(CType(c, SBPIDAL.IDAL).UpdateData(ds))
         Dim enabled As Boolean = True
         UI.Run(Sub()
                    Dim f As New CustomerForm.frmCustomer

@@ -4,7 +4,6 @@ Namespace MyXPButton
     Public Class emunType
         Public Enum BtnShape
             Rectangle
-            Ellipse
         End Enum
 
         Public Enum XPStyle

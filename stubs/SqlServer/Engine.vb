@@ -11,29 +11,13 @@ Public Class Engine
         Public Name As String
         Public Type As String = "varchar"
         Public Value As Object
-        Public Output As Boolean
         ''' <summary>Sent as "default": SqlClient's parameter whose Value is Nothing.</summary>
         Public Missing As Boolean
     End Class
 
-    Private Class ReturnSignal
-        Inherits Exception
-        Public Status As Integer
-    End Class
-    Private Class BreakSignal
-        Inherits Exception
-    End Class
-    Private Class ContinueSignal
-        Inherits Exception
-    End Class
-
-    Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSERVER_TRACE") IsNot Nothing
     Private ReadOnly s As Session
     Private ReadOnly w As TdsWriter
     Private depth As Integer
-    Private noCount As Boolean
-    Private rowCount As Long
-    Private lastError As Integer
     Private tokens As IList(Of TSqlParserToken)
     Private starts As Dictionary(Of Integer, List(Of TSqlFragment))
     Private schema As Dictionary(Of String, Dictionary(Of String, String))
@@ -59,7 +43,6 @@ Public Class Engine
     Public Sub RunRpc(ByVal name As String, ByVal args As List(Of Variable))
         Try
             depth = 1
-            Dim status As Integer = 0
             If name.ToLower() = "sp_executesql" Then
                 Dim vars As New Dictionary(Of String, Variable)(StringComparer.OrdinalIgnoreCase)
                 For Each a In args.Skip(2)
@@ -68,9 +51,9 @@ Public Class Engine
                 Next
                 RunText(CStr(args(0).Value), vars)
             Else
-                status = CallProcedure(name, args)
+                CallProcedure(name, args)
             End If
-            w.ReturnStatus(status)
+            w.ReturnStatus(0)
             w.Done(&HFE, 0, &HE0, 0)
         Catch ex As Exception
             SendError(ex)
@@ -143,20 +126,15 @@ Public Class Engine
             Dim keep As Boolean = False
             If TypeOf node Is BinaryExpression Then
                 keep = CType(node, BinaryExpression).BinaryExpressionType = BinaryExpressionType.Add
-            ElseIf TypeOf node Is FunctionCall OrElse TypeOf node Is LeftFunctionCall OrElse TypeOf node Is RightFunctionCall _
-                OrElse TypeOf node Is ConvertCall OrElse TypeOf node Is CastCall OrElse TypeOf node Is IIfCall Then
+            ElseIf TypeOf node Is FunctionCall OrElse TypeOf node Is LeftFunctionCall OrElse TypeOf node Is ConvertCall Then
                 keep = True
             ElseIf TypeOf node Is SelectScalarExpression Then
                 Dim e As SelectScalarExpression = CType(node, SelectScalarExpression)
                 keep = e.ColumnName IsNot Nothing AndAlso e.ColumnName.StartOffset < e.Expression.StartOffset
-            ElseIf TypeOf node Is QuerySpecification Then
-                keep = CType(node, QuerySpecification).TopRowFilter IsNot Nothing
             ElseIf TypeOf node Is DeleteSpecification Then
                 keep = CType(node, DeleteSpecification).FromClause IsNot Nothing
             ElseIf TypeOf node Is QualifiedJoin Then
                 keep = TypeOf CType(node, QualifiedJoin).SecondTableReference Is QualifiedJoin
-            ElseIf TypeOf node Is NamedTableReference Then
-                keep = CType(node, NamedTableReference).TableHints.Count > 0
             End If
             If keep AndAlso node.FirstTokenIndex >= 0 Then
                 If Not found.ContainsKey(node.FirstTokenIndex) Then found(node.FirstTokenIndex) = New List(Of TSqlFragment)
@@ -178,22 +156,10 @@ Public Class Engine
             NonQuery(T(st), vars, &HC5)
         ElseIf TypeOf st Is DeleteStatement Then
             NonQuery(T(st), vars, &HC4)
-        ElseIf TypeOf st Is TruncateTableStatement Then
-            NonQuery("DELETE FROM " & T(CType(st, TruncateTableStatement).TableName), vars, &HC4)
         ElseIf TypeOf st Is DeclareVariableStatement Then
             For Each d In CType(st, DeclareVariableStatement).Declarations
-                Dim v As New Variable With {.Name = d.VariableName.Value, .Type = TypeText(d.DataType)}
-                If d.Value IsNot Nothing Then v.Value = Coerce(Evaluate(d.Value, vars), v.Type)
-                vars(v.Name) = v
+                vars(d.VariableName.Value) = New Variable With {.Name = d.VariableName.Value, .Type = TypeText(d.DataType)}
             Next
-        ElseIf TypeOf st Is SetVariableStatement Then
-            Dim sv As SetVariableStatement = CType(st, SetVariableStatement)
-            Dim v As Variable = Lookup(vars, sv.Variable.Name)
-            v.Value = Coerce(Evaluate(sv.Expression, vars), v.Type)
-        ElseIf TypeOf st Is PredicateSetStatement Then
-            Dim ps As PredicateSetStatement = CType(st, PredicateSetStatement)
-            If (ps.Options And SetOptions.NoCount) = SetOptions.NoCount Then noCount = ps.IsOn
-        ElseIf TypeOf st Is SetCommandStatement OrElse TypeOf st Is SetTransactionIsolationLevelStatement OrElse TypeOf st Is SetRowCountStatement Then
         ElseIf TypeOf st Is IfStatement Then
             Dim f As IfStatement = CType(st, IfStatement)
             If Test(f.Predicate, vars) Then
@@ -201,29 +167,6 @@ Public Class Engine
             ElseIf f.ElseStatement IsNot Nothing Then
                 Exec(f.ElseStatement, vars)
             End If
-        ElseIf TypeOf st Is WhileStatement Then
-            Dim wh As WhileStatement = CType(st, WhileStatement)
-            While Test(wh.Predicate, vars)
-                Try
-                    Exec(wh.Statement, vars)
-                Catch ex As BreakSignal
-                    Exit While
-                Catch ex As ContinueSignal
-                End Try
-            End While
-        ElseIf TypeOf st Is BreakStatement Then
-            Throw New BreakSignal
-        ElseIf TypeOf st Is ContinueStatement Then
-            Throw New ContinueSignal
-        ElseIf TypeOf st Is BeginEndBlockStatement Then
-            For Each inner In CType(st, BeginEndBlockStatement).StatementList.Statements
-                Exec(inner, vars)
-            Next
-        ElseIf TypeOf st Is ReturnStatement Then
-            Dim r As ReturnStatement = CType(st, ReturnStatement)
-            Throw New ReturnSignal With {.Status = If(r.Expression Is Nothing, 0, CInt(ToNumber(Evaluate(r.Expression, vars))))}
-        ElseIf TypeOf st Is ExecuteStatement Then
-            RunExecute(CType(st, ExecuteStatement).ExecuteSpecification, vars)
         ElseIf TypeOf st Is CreateTableStatement Then
             CreateTable(CType(st, CreateTableStatement))
         ElseIf TypeOf st Is ProcedureStatementBody Then
@@ -231,23 +174,8 @@ Public Class Engine
             Dim text As String = String.Join("", Enumerable.Range(st.FirstTokenIndex, st.LastTokenIndex - st.FirstTokenIndex + 1).Select(Function(i) tokens(i).Text))
             Dim name As String = p.ProcedureReference.Name.BaseIdentifier.Value
             Command("DELETE FROM __procs WHERE name = @n; INSERT INTO __procs(name, body) VALUES (@n, @b)", Nothing, "@n", name.ToLower(), "@b", text).ExecuteNonQuery()
-        ElseIf TypeOf st Is DropTableStatement Then
-            Dim dt As DropTableStatement = CType(st, DropTableStatement)
-            For Each o In dt.Objects
-                Command("DROP TABLE " & If(dt.IsIfExists, "IF EXISTS ", "") & """" & o.BaseIdentifier.Value & """", Nothing).ExecuteNonQuery()
-            Next
-        ElseIf TypeOf st Is DropProcedureStatement Then
-            For Each o In CType(st, DropProcedureStatement).Objects
-                Command("DELETE FROM __procs WHERE name = @n", Nothing, "@n", o.BaseIdentifier.Value.ToLower()).ExecuteNonQuery()
-            Next
         ElseIf TypeOf st Is CreateDatabaseStatement Then
             CreateDatabase(CType(st, CreateDatabaseStatement).DatabaseName.Value)
-        ElseIf TypeOf st Is UseStatement Then
-            Dim db As String = CType(st, UseStatement).DatabaseName.Value
-            If Not DatabaseExists(db) Then Throw New SqlError(911, "Database '" & db & "' does not exist. Make sure that the name is entered correctly.")
-            Dim old As String = s.Database
-            s.UseDatabase(db)
-            w.EnvChange(1, s.Database, old)
         ElseIf TypeOf st Is BackupDatabaseStatement Then
             Dim bk As BackupDatabaseStatement = CType(st, BackupDatabaseStatement)
             Backup(NameOf_(bk.DatabaseName, vars), CStr(Evaluate(bk.Devices(0).PhysicalDevice, vars)))
@@ -256,15 +184,6 @@ Public Class Engine
             Restore(NameOf_(rs.DatabaseName, vars), CStr(Evaluate(rs.Devices(0).PhysicalDevice, vars)))
         ElseIf TypeOf st Is KillStatement Then
             Kill(CInt(ToNumber(Evaluate(CType(st, KillStatement).Parameter, vars))))
-        ElseIf TypeOf st Is RaiseErrorStatement Then
-            Dim re As RaiseErrorStatement = CType(st, RaiseErrorStatement)
-            Dim sev As Integer = CInt(ToNumber(Evaluate(re.SecondParameter, vars)))
-            Dim text As String = ToText(Evaluate(re.FirstParameter, vars))
-            If sev > 10 Then Throw New SqlError(50000, text, sev)
-            w.Message(&HAB, 50000, sev, text)
-        ElseIf TypeOf st Is PrintStatement Then
-            w.Message(&HAB, 0, 0, ToText(Evaluate(CType(st, PrintStatement).Expression, vars)))
-        ElseIf TypeOf st Is BeginTransactionStatement OrElse TypeOf st Is CommitTransactionStatement OrElse TypeOf st Is RollbackTransactionStatement Then
         Else
             Throw New SqlError(102, "Incorrect syntax: " & st.GetType().Name & " is not supported here.", 15)
         End If
@@ -288,17 +207,14 @@ Public Class Engine
             For Each part As TSqlFragment In New TSqlFragment() {qs.FromClause, qs.WhereClause, qs.GroupByClause, qs.HavingClause, qs.OrderByClause}
                 If part IsNot Nothing Then sb.Append(" " & T(part))
             Next
-            Dim n As Long = 0
             Using rd As SqliteDataReader = Command(sb.ToString(), vars).ExecuteReader()
                 While rd.Read()
-                    n += 1
                     For i As Integer = 0 To sets.Count - 1
                         Dim v As Variable = Lookup(vars, sets(i).Variable.Name)
                         v.Value = Coerce(If(rd.IsDBNull(i), Nothing, rd.GetValue(i)), v.Type)
                     Next
                 End While
             End Using
-            rowCount = n
             Return
         End If
         Dim q As QueryExpression = sel.QueryExpression
@@ -311,31 +227,8 @@ Public Class Engine
         Query(T(sel), vars, TryCast(q, QuerySpecification))
     End Sub
 
-    Private Sub RunExecute(ByVal spec As ExecuteSpecification, ByVal vars As Dictionary(Of String, Variable))
-        If TypeOf spec.ExecutableEntity Is ExecutableStringList Then
-            Dim sl As ExecutableStringList = CType(spec.ExecutableEntity, ExecutableStringList)
-            Dim text As String = String.Join("", sl.Strings.Select(Function(x) ToText(Evaluate(x, vars))))
-            Dim saved = tokens, savedStarts = starts
-            RunText(text, New Dictionary(Of String, Variable)(StringComparer.OrdinalIgnoreCase))
-            tokens = saved : starts = savedStarts
-            Return
-        End If
-        Dim pr As ExecutableProcedureReference = CType(spec.ExecutableEntity, ExecutableProcedureReference)
-        Dim name As String = pr.ProcedureReference.ProcedureReference.Name.BaseIdentifier.Value
-        Dim args As New List(Of Variable)
-        For Each p In pr.Parameters
-            args.Add(New Variable With {.Name = If(p.Variable Is Nothing, Nothing, p.Variable.Name), .Value = Evaluate(p.ParameterValue, vars), .Output = p.IsOutput})
-        Next
-        Dim status As Integer = CallProcedure(name, args)
-        For Each p In pr.Parameters.Where(Function(x) x.IsOutput)
-            Dim target As String = CType(p.ParameterValue, VariableReference).Name
-            Lookup(vars, target).Value = args(pr.Parameters.IndexOf(p)).Value
-        Next
-        If spec.Variable IsNot Nothing Then Lookup(vars, spec.Variable.Name).Value = CLng(status)
-    End Sub
-
-    ''' <summary>Runs a system procedure or a stored procedure; returns its RETURN status.</summary>
-    Private Function CallProcedure(ByVal name As String, ByVal args As List(Of Variable)) As Integer
+    ''' <summary>Runs a system procedure or a stored procedure.</summary>
+    Private Sub CallProcedure(ByVal name As String, ByVal args As List(Of Variable))
         Select Case name.ToLower()
             Case "sp_databases"
                 Dim cols As New List(Of Col) From {New Col With {.Name = "DATABASE_NAME", .Kind = ColKind.NVarChar}, New Col With {.Name = "DATABASE_SIZE", .Kind = ColKind.Int}, New Col With {.Name = "REMARKS", .Kind = ColKind.NVarChar}}
@@ -344,7 +237,7 @@ Public Class Engine
                     rows.Add(New Object() {Path.GetFileNameWithoutExtension(f), CLng(New FileInfo(f).Length \ 1024), Nothing})
                 Next
                 SendRows(cols, rows)
-                Return 0
+                Return
             Case "sp_who"
                 Dim cols As New List(Of Col)
                 For Each c In New String() {"spid", "ecid", "status", "loginame", "hostname", "blk", "dbname", "cmd", "request_id"}
@@ -358,14 +251,14 @@ Public Class Engine
                     Next
                 End SyncLock
                 SendRows(cols, rows)
-                Return 0
+                Return
         End Select
         Dim body As String = Nothing
         Using rd As SqliteDataReader = Command("SELECT body FROM __procs WHERE name = @n", Nothing, "@n", name.ToLower()).ExecuteReader()
             If rd.Read() Then body = rd.GetString(0)
         End Using
         If body Is Nothing Then Throw New SqlError(2812, "Could not find stored procedure '" & name & "'.")
-        Dim savedTokens = tokens, savedStarts = starts, savedNoCount = noCount
+        Dim savedTokens = tokens, savedStarts = starts
         Try
             Dim script As TSqlScript = Parse(body)
             Dim proc As ProcedureStatementBody = CType(script.Batches(0).Statements(0), ProcedureStatementBody)
@@ -385,26 +278,18 @@ Public Class Engine
                 vars(v.Name) = v
             Next
             depth += 1
-            Dim status As Integer = 0
             Try
                 For Each st In proc.StatementList.Statements
                     Exec(st, vars)
                 Next
-            Catch ex As ReturnSignal
-                status = ex.Status
             Finally
                 depth -= 1
             End Try
-            For Each a In args.Where(Function(x) x.Output AndAlso x.Name IsNot Nothing)
-                If vars.ContainsKey(a.Name) Then a.Value = vars(a.Name).Value
-            Next
-            Return status
         Finally
             tokens = savedTokens
             starts = savedStarts
-            noCount = savedNoCount
         End Try
-    End Function
+    End Sub
 
 #End Region
 
@@ -413,13 +298,10 @@ Public Class Engine
     Private Function Command(ByVal sql As String, ByVal vars As Dictionary(Of String, Variable), ByVal ParamArray pairs As Object()) As SqliteCommand
         Dim cmd As SqliteCommand = s.Conn.CreateCommand()
         cmd.CommandText = sql
-        If Trace Then Console.Error.WriteLine(sql)
         If vars IsNot Nothing Then
             For Each v In vars.Values
                 cmd.Parameters.AddWithValue("@" & v.Name.TrimStart("@"c).ToLower(), ToSqlite(v.Value))
             Next
-            cmd.Parameters.AddWithValue("@__rowcount", rowCount)
-            cmd.Parameters.AddWithValue("@__error", CLng(lastError))
         End If
         For i As Integer = 0 To pairs.Length - 1 Step 2
             cmd.Parameters.AddWithValue(CStr(pairs(i)), ToSqlite(pairs(i + 1)))
@@ -428,18 +310,17 @@ Public Class Engine
     End Function
 
     Private Sub NonQuery(ByVal sql As String, ByVal vars As Dictionary(Of String, Variable), ByVal curCmd As Integer)
+        Dim count As Long
         Try
-            rowCount = Command(sql, vars).ExecuteNonQuery()
-            lastError = 0
+            count = Command(sql, vars).ExecuteNonQuery()
         Catch ex As SqliteException
-            lastError = ToSqlError(ex).Number
             Throw ToSqlError(ex)
         End Try
-        DoneStatement(curCmd, rowCount)
+        DoneStatement(curCmd, count)
     End Sub
 
     Private Sub DoneStatement(ByVal curCmd As Integer, ByVal count As Long)
-        w.Done(If(depth > 0, &HFF, &HFD), If(noCount, 1, &H11), curCmd, If(noCount, 0, count))
+        w.Done(If(depth > 0, &HFF, &HFD), &H11, curCmd, count)
     End Sub
 
     Private Function Evaluate(ByVal e As ScalarExpression, ByVal vars As Dictionary(Of String, Variable)) As Object
@@ -484,7 +365,6 @@ Public Class Engine
                 Next
             End Using
         Catch ex As SqliteException
-            lastError = ToSqlError(ex).Number
             Throw ToSqlError(ex)
         End Try
         SendRows(cols, rows)
@@ -498,8 +378,6 @@ Public Class Engine
                 w.Value(cols(i), r(i))
             Next
         Next
-        rowCount = rows.Count
-        lastError = 0
         DoneStatement(&HC1, rows.Count)
     End Sub
 
@@ -511,7 +389,6 @@ Public Class Engine
     ''' </summary>
     Private Function Hint(ByVal e As ScalarExpression, ByVal qs As QuerySpecification) As String
         If TypeOf e Is ConvertCall Then Return TypeText(CType(e, ConvertCall).DataType)
-        If TypeOf e Is CastCall Then Return TypeText(CType(e, CastCall).DataType)
         If TypeOf e Is IntegerLiteral Then Return "int"
         If TypeOf e Is NumericLiteral Then
             Dim v As String = CType(e, NumericLiteral).Value
@@ -521,8 +398,7 @@ Public Class Engine
             Dim f As FunctionCall = CType(e, FunctionCall)
             Select Case f.FunctionName.Value.ToUpper()
                 Case "COUNT" : Return "int"
-                Case "GETDATE" : Return "datetime"
-                Case "SUM", "MIN", "MAX", "AVG", "ISNULL", "ROUND", "ABS"
+                Case "SUM", "MIN", "MAX", "ISNULL"
                     If f.Parameters.Count > 0 Then Return Hint(f.Parameters(0), qs)
             End Select
             Return Nothing
@@ -612,27 +488,16 @@ Public Class Engine
         Dim m As Match = Regex.Match(tx, "\(\s*\d+\s*,\s*(\d+)\s*\)")
         If tx.StartsWith("int") Then
             c.Kind = ColKind.Int
-        ElseIf tx.StartsWith("bigint") Then
-            c.Kind = ColKind.BigInt
-        ElseIf tx.StartsWith("smallint") Then
-            c.Kind = ColKind.SmallInt
-        ElseIf tx.StartsWith("tinyint") Then
-            c.Kind = ColKind.TinyInt
         ElseIf tx.StartsWith("bit") Then
             c.Kind = ColKind.Bit
         ElseIf tx.StartsWith("decimal") OrElse tx.StartsWith("numeric") Then
             c.Kind = ColKind.Decimal
             c.Scale = If(m.Success, CInt(m.Groups(1).Value), 0)
-        ElseIf tx.Contains("money") Then
-            c.Kind = ColKind.Decimal
-            c.Scale = 4
-        ElseIf tx.StartsWith("float") Then
-            c.Kind = ColKind.Float
         ElseIf tx.StartsWith("real") Then
             c.Kind = ColKind.Real
         ElseIf tx.Contains("date") Then
             c.Kind = ColKind.DateTime
-        ElseIf tx.Contains("binary") OrElse tx.StartsWith("image") Then
+        ElseIf tx.StartsWith("image") Then
             c.Kind = ColKind.VarBinary
         Else
             c.Kind = ColKind.NVarChar
@@ -738,13 +603,6 @@ Public Class Engine
                 If d IsNot Nothing Then Return "'" & d & "'"
                 Return text
             Case TSqlTokenType.Variable
-                If text.StartsWith("@@") Then
-                    Select Case text.ToLower()
-                        Case "@@rowcount" : Return "@__rowcount"
-                        Case "@@error" : Return "@__error"
-                        Case "@@identity" : Return "last_insert_rowid()"
-                    End Select
-                End If
                 Return text.ToLower()
             Case TSqlTokenType.Insert
                 Dim nx As TSqlParserToken = NextToken(i)
@@ -763,72 +621,36 @@ Public Class Engine
         ElseIf TypeOf f Is LeftFunctionCall Then
             Dim l As LeftFunctionCall = CType(f, LeftFunctionCall)
             Return "substr(" & T(l.Parameters(0)) & ", 1, " & T(l.Parameters(1)) & ")"
-        ElseIf TypeOf f Is RightFunctionCall Then
-            Dim r As RightFunctionCall = CType(f, RightFunctionCall)
-            Return "tsql_right(" & T(r.Parameters(0)) & ", " & T(r.Parameters(1)) & ")"
         ElseIf TypeOf f Is ConvertCall Then
             Dim c As ConvertCall = CType(f, ConvertCall)
             Return "tsql_convert('" & TypeText(c.DataType) & "', " & T(c.Parameter) & ", " & If(c.Style Is Nothing, "NULL", T(c.Style)) & ")"
-        ElseIf TypeOf f Is CastCall Then
-            Dim c As CastCall = CType(f, CastCall)
-            Return "tsql_convert('" & TypeText(c.DataType) & "', " & T(c.Parameter) & ", NULL)"
-        ElseIf TypeOf f Is IIfCall Then
-            Dim c As IIfCall = CType(f, IIfCall)
-            Return "(CASE WHEN " & T(c.Predicate) & " THEN " & T(c.ThenExpression) & " ELSE " & T(c.ElseExpression) & " END)"
         ElseIf TypeOf f Is FunctionCall Then
             Return CallText(CType(f, FunctionCall))
         ElseIf TypeOf f Is SelectScalarExpression Then
             Dim e As SelectScalarExpression = CType(f, SelectScalarExpression)
             Return T(e.Expression) & " AS """ & e.ColumnName.Value & """"
-        ElseIf TypeOf f Is QuerySpecification Then
-            Dim q As QuerySpecification = CType(f, QuerySpecification)
-            Return Emit(q.FirstTokenIndex, q.LastTokenIndex, q, q.TopRowFilter.FirstTokenIndex, q.TopRowFilter.LastTokenIndex) & " LIMIT " & T(q.TopRowFilter.Expression)
         ElseIf TypeOf f Is DeleteSpecification Then
             Dim d As DeleteSpecification = CType(f, DeleteSpecification)
             Dim target As String = CType(d.Target, NamedTableReference).SchemaObject.BaseIdentifier.Value
-            Dim real As String = target
-            Dim finder As New TableFinder
-            d.FromClause.Accept(finder)
-            For Each n In finder.Tables
-                If n.Alias IsNot Nothing AndAlso String.Equals(n.Alias.Value, target, StringComparison.OrdinalIgnoreCase) Then real = n.SchemaObject.BaseIdentifier.Value
-            Next
-            Return "DELETE FROM """ & real & """ WHERE rowid IN (SELECT """ & target & """.rowid " & T(d.FromClause) & If(d.WhereClause Is Nothing, "", " " & T(d.WhereClause)) & ")"
+            Return "DELETE FROM """ & target & """ WHERE rowid IN (SELECT """ & target & """.rowid " & T(d.FromClause) & If(d.WhereClause Is Nothing, "", " " & T(d.WhereClause)) & ")"
         ElseIf TypeOf f Is QualifiedJoin Then
             Dim j As QualifiedJoin = CType(f, QualifiedJoin)
             Dim kind As String = Choose(CInt(j.QualifiedJoinType) + 1, "INNER JOIN", "LEFT OUTER JOIN", "RIGHT OUTER JOIN", "FULL OUTER JOIN").ToString()
             Return T(j.FirstTableReference) & " " & kind & " (" & T(j.SecondTableReference) & ") ON " & T(j.SearchCondition)
-        ElseIf TypeOf f Is NamedTableReference Then
-            Dim n As NamedTableReference = CType(f, NamedTableReference)
-            Return T(n.SchemaObject) & If(n.Alias Is Nothing, "", " " & n.Alias.Value)
         End If
         Return T(f)
     End Function
 
-    Private Class TableFinder
-        Inherits TSqlFragmentVisitor
-        Public ReadOnly Tables As New List(Of NamedTableReference)
-        Public Overrides Sub Visit(ByVal node As NamedTableReference)
-            Tables.Add(node)
-        End Sub
-    End Class
-
     Private Function CallText(ByVal fc As FunctionCall) As String
         Dim name As String = fc.FunctionName.Value.ToUpper()
         Dim args As List(Of String) = fc.Parameters.Select(Function(p) T(p)).ToList()
-        Dim distinct As String = If(fc.UniqueRowFilter = UniqueRowFilter.Distinct, "DISTINCT ", "")
         Select Case name
             Case "COUNT"
-                If fc.Parameters.Count = 1 AndAlso TypeOf fc.Parameters(0) Is ColumnReferenceExpression AndAlso CType(fc.Parameters(0), ColumnReferenceExpression).ColumnType = ColumnType.Wildcard Then Return "count(*)"
-                Return "count(" & distinct & args(0) & ")"
-            Case "SUM", "MIN", "MAX", "AVG"
-                Return LCase(name) & "(" & distinct & args(0) & ")"
+                If TypeOf fc.Parameters(0) Is ColumnReferenceExpression AndAlso CType(fc.Parameters(0), ColumnReferenceExpression).ColumnType = ColumnType.Wildcard Then Return "count(*)"
+                Return "count(" & args(0) & ")"
+            Case "SUM", "MIN", "MAX"
+                Return LCase(name) & "(" & args(0) & ")"
             Case "ISNULL" : Return "ifnull(" & String.Join(", ", args) & ")"
-            Case "SUBSTRING" : Return "substr(" & String.Join(", ", args) & ")"
-            Case "ABS", "ROUND", "UPPER", "LOWER", "LTRIM", "RTRIM", "REPLACE"
-                Return LCase(name) & "(" & String.Join(", ", args) & ")"
-            Case "DATEADD", "DATEDIFF", "DATEPART", "DATENAME"
-                args(0) = "'" & fc.Parameters(0).ToString() & "'"
-                If TypeOf fc.Parameters(0) Is ColumnReferenceExpression Then args(0) = "'" & CType(fc.Parameters(0), ColumnReferenceExpression).MultiPartIdentifier.Identifiers(0).Value.ToLower() & "'"
         End Select
         Return "tsql_" & LCase(name) & "(" & String.Join(", ", args) & ")"
     End Function
@@ -1071,10 +893,10 @@ Public Class Engine
     Public Shared Function Coerce(ByVal v As Object, ByVal type As String) As Object
         If v Is Nothing OrElse TypeOf v Is DBNull Then Return Nothing
         Dim t As String = type.ToLower()
-        If Regex.IsMatch(t, "^(int|bigint|smallint|tinyint|bit)") Then
+        If Regex.IsMatch(t, "^(int|bit)") Then
             Dim n As Object = ToNumber(v)
             Return If(TypeOf n Is Double, CLng(Math.Truncate(CDbl(n))), n)
-        ElseIf Regex.IsMatch(t, "^(decimal|numeric|money|smallmoney|float|real)") Then
+        ElseIf t.StartsWith("decimal") Then
             Return Convert.ToDouble(ToNumber(v))
         ElseIf t.Contains("date") Then
             Dim d As Object = ToDate(v)

@@ -186,7 +186,7 @@ Public Class Session
             Dim flags As Integer = r.B()
             Dim tn As String = ""
             Dim v As Object = r.TypedValue(tn)
-            args.Add(New Engine.Variable With {.Name = pname, .Type = tn, .Value = v, .Output = (flags And 1) = 1, .Missing = (flags And 2) = 2})
+            args.Add(New Engine.Variable With {.Name = pname, .Type = tn, .Value = v, .Missing = (flags And 2) = 2})
         End While
         Status = "runnable"
         Dim ex As New Engine(Me, w)

@@ -5,10 +5,8 @@ Public Enum ColKind
     Int
     BigInt
     SmallInt
-    TinyInt
     Bit
     [Decimal]
-    Float
     Real
     DateTime
     NVarChar
@@ -120,10 +118,8 @@ Public Class TdsWriter
             Case ColKind.Int : B(&H26) : B(4)
             Case ColKind.BigInt : B(&H26) : B(8)
             Case ColKind.SmallInt : B(&H26) : B(2)
-            Case ColKind.TinyInt : B(&H26) : B(1)
             Case ColKind.Bit : B(&H68) : B(1)
             Case ColKind.Decimal : B(&H6A) : B(17) : B(38) : B(c.Scale)
-            Case ColKind.Float : B(&H6D) : B(8)
             Case ColKind.Real : B(&H6D) : B(4)
             Case ColKind.DateTime : B(&H6F) : B(8)
             Case ColKind.NVarChar : B(&HE7) : U16(&HFFFF) : Bytes(Collation)
@@ -135,14 +131,13 @@ Public Class TdsWriter
     Public Sub Value(ByVal c As Col, ByVal v As Object)
         Dim isNull As Boolean = v Is Nothing OrElse TypeOf v Is DBNull
         Select Case c.Kind
-            Case ColKind.Int, ColKind.BigInt, ColKind.SmallInt, ColKind.TinyInt
+            Case ColKind.Int, ColKind.BigInt, ColKind.SmallInt
                 If isNull Then B(0) : Return
                 Dim n As Long = Convert.ToInt64(Engine.ToNumber(v))
                 Select Case c.Kind
                     Case ColKind.Int : B(4) : I32(CInt(n))
                     Case ColKind.BigInt : B(8) : I64(n)
-                    Case ColKind.SmallInt : B(2) : U16(CInt(n))
-                    Case Else : B(1) : B(CInt(n))
+                    Case Else : B(2) : U16(CInt(n))
                 End Select
             Case ColKind.Bit
                 If isNull Then B(0) : Return
@@ -156,9 +151,6 @@ Public Class TdsWriter
                 Dim m(15) As Byte
                 Array.Copy(mag, m, Math.Min(16, mag.Length))
                 Bytes(m)
-            Case ColKind.Float
-                If isNull Then B(0) : Return
-                B(8) : Bytes(BitConverter.GetBytes(Convert.ToDouble(Engine.ToNumber(v))))
             Case ColKind.Real
                 If isNull Then B(0) : Return
                 B(4) : Bytes(BitConverter.GetBytes(Convert.ToSingle(Engine.ToNumber(v))))
@@ -246,32 +238,18 @@ Public Class TdsReader
     Public Function TypedValue(ByRef typeName As String) As Object
         Dim t As Integer = B()
         Select Case t
-            Case &H1F : typeName = "varchar" : Return Nothing
-            Case &H30 : typeName = "tinyint" : Return CLng(B())
-            Case &H32 : typeName = "bit" : Return CLng(B())
-            Case &H34 : typeName = "smallint" : Return CLng(CShort(U16() And &HFFFF))
-            Case &H38 : typeName = "int" : Return CLng(I32())
-            Case &H7F : typeName = "bigint" : Return I64()
-            Case &H3B : typeName = "real" : Return CDbl(BitConverter.ToSingle(Take(4), 0))
-            Case &H3E : typeName = "float" : Return BitConverter.ToDouble(Take(8), 0)
-            Case &H3D : typeName = "datetime" : Return ReadDateTime(8)
-            Case &H3A : typeName = "smalldatetime" : Return ReadDateTime(4)
-            Case &H3C : typeName = "money" : Return ReadMoney(8)
-            Case &H7A : typeName = "money" : Return ReadMoney(4)
-            Case &H26, &H68, &H6D, &H6E, &H6F, &H24
+            Case &H26, &H68, &H6D, &H6F
                 B()
                 Dim n As Integer = B()
-                typeName = Choose(Array.IndexOf(New Integer() {&H26, &H68, &H6D, &H6E, &H6F, &H24}, t) + 1, "int", "bit", "float", "money", "datetime", "uniqueidentifier").ToString
+                typeName = Choose(Array.IndexOf(New Integer() {&H26, &H68, &H6D, &H6F}, t) + 1, "int", "bit", "float", "datetime").ToString
                 If n = 0 Then Return Nothing
                 Select Case t
                     Case &H26 : Return If(n = 1, CLng(B()), If(n = 2, CLng(CShort(U16() And &HFFFF)), If(n = 4, CLng(I32()), I64())))
                     Case &H68 : Return CLng(B())
                     Case &H6D : Return If(n = 4, CDbl(BitConverter.ToSingle(Take(4), 0)), BitConverter.ToDouble(Take(8), 0))
-                    Case &H6E : Return ReadMoney(n)
-                    Case &H6F : Return ReadDateTime(n)
-                    Case Else : Return New Guid(Take(16)).ToString()
+                    Case Else : Return ReadDateTime(n)
                 End Select
-            Case &H6A, &H6C
+            Case &H6C
                 B() : B()
                 Dim scale As Integer = B()
                 typeName = "decimal"
@@ -282,69 +260,24 @@ Public Class TdsReader
                 mag.Add(0)
                 Dim v As Decimal = CDec(New Numerics.BigInteger(mag.ToArray())) / CDec(10 ^ scale)
                 Return CDbl(If(sign = 0, -v, v))
-            Case &H28
-                typeName = "date"
-                Dim n As Integer = B()
-                If n = 0 Then Return Nothing
-                Dim d As Byte() = Take(3)
-                Return Engine.DateText(New Date(1, 1, 1).AddDays(d(0) Or (CInt(d(1)) << 8) Or (CInt(d(2)) << 16)))
-            Case &H29, &H2A, &H2B
-                Dim scale As Integer = B()
-                typeName = "datetime2"
-                Dim n As Integer = B()
-                If n = 0 Then Return Nothing
+            Case &HA7, &HE7
+                U16()
+                Dim coll As Byte() = Take(5)
+                Dim n As Integer = U16()
+                typeName = If(t = &HE7, "nvarchar", "varchar")
+                If n = &HFFFF Then Return Nothing
                 Dim raw As Byte() = Take(n)
-                Dim tlen As Integer = If(scale <= 2, 3, If(scale <= 4, 4, 5))
-                Dim ticks As Long = 0
-                For i As Integer = tlen - 1 To 0 Step -1
-                    ticks = (ticks << 8) Or raw(i)
-                Next
-                ticks = CLng(ticks * 10 ^ (7 - scale))
-                Dim day As Date = New Date(1, 1, 1)
-                If t <> &H29 Then day = day.AddDays(raw(tlen) Or (CInt(raw(tlen + 1)) << 8) Or (CInt(raw(tlen + 2)) << 16))
-                Return Engine.DateText(day.AddTicks(ticks))
-            Case &HA7, &HAF, &HE7, &HEF, &HA5, &HAD
-                Dim maxLen As Integer = U16()
-                Dim coll As Byte() = Nothing
-                If t <> &HA5 AndAlso t <> &HAD Then coll = Take(5)
-                Dim raw As Byte()
-                If maxLen = &HFFFF Then
-                    raw = ReadPlp()
-                Else
-                    Dim n As Integer = U16()
-                    raw = If(n = &HFFFF, Nothing, Take(n))
-                End If
-                typeName = If(t = &HE7 OrElse t = &HEF, "nvarchar", If(t = &HA5 OrElse t = &HAD, "varbinary", "varchar"))
-                If raw Is Nothing Then Return Nothing
-                If typeName = "varbinary" Then Return raw
-                If typeName = "nvarchar" Then Return Encoding.Unicode.GetString(raw)
+                If t = &HE7 Then Return Encoding.Unicode.GetString(raw)
                 Return CodePage(coll).GetString(raw)
-            Case &H23, &H63, &H22
+            Case &H22
                 I32()
-                Dim coll As Byte() = Nothing
-                If t <> &H22 Then coll = Take(5)
-                typeName = If(t = &H63, "ntext", If(t = &H22, "varbinary", "text"))
+                typeName = "varbinary"
                 Dim n As Integer = I32()
                 If n = -1 Then Return Nothing
-                Dim raw As Byte() = Take(n)
-                If t = &H22 Then Return raw
-                If t = &H63 Then Return Encoding.Unicode.GetString(raw)
-                Return CodePage(coll).GetString(raw)
+                Return Take(n)
             Case Else
                 Throw New SqlError(8016, "The incoming tabular data stream (TDS) remote procedure call (RPC) protocol stream is incorrect. Type " & t & " is not supported.")
         End Select
-    End Function
-
-    Private Function ReadPlp() As Byte()
-        Dim total As Long = I64()
-        If total = -1 Then Return Nothing
-        Dim ms As New MemoryStream
-        Do
-            Dim n As Integer = I32()
-            If n = 0 Then Exit Do
-            ms.Write(Take(n), 0, n)
-        Loop
-        Return ms.ToArray()
     End Function
 
     Private Function ReadDateTime(ByVal n As Integer) As String
@@ -356,13 +289,6 @@ Public Class TdsReader
         Dim d As Integer = I32()
         Dim ticks As Integer = I32()
         Return Engine.DateText(New Date(1900, 1, 1).AddDays(d).AddMilliseconds(Math.Round(ticks * 1000.0 / 300)))
-    End Function
-
-    Private Function ReadMoney(ByVal n As Integer) As Double
-        If n = 4 Then Return I32() / 10000.0
-        Dim hi As Long = I32()
-        Dim lo As Long = CLng(CUInt(I32() And &HFFFFFFFFL))
-        Return ((hi << 32) Or lo) / 10000.0
     End Function
 
     Private Shared Function CodePage(ByVal coll As Byte()) As Encoding
