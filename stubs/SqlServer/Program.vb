@@ -32,6 +32,7 @@ Module Program
         Console.WriteLine("listening on 127.0.0.1:" & args(0))
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
+            client.NoDelay = True   ' replies go out at once, as SQL Server sends them
             Dim s As Session
             SyncLock Sessions
                 s = New Session(client, nextSpid)
