@@ -383,7 +383,7 @@ Public Class Engine
 
     ''' <summary>
     ''' The type of an expression column, worked out from the query's own tables and expressions:
-    ''' casts, COUNT, the columns of the tables and derived tables in its FROM clause, and decimal
+    ''' CONVERT, COUNT, the columns of the tables and derived tables in its FROM clause, and decimal
     ''' arithmetic with SQL Server's scales (the sum for * up to 6, the larger for + and -, at least 6
     ''' for /).
     ''' </summary>
