@@ -138,13 +138,14 @@ Public Class ReportTests
     <Fact>
     Public Sub ClosingCarriesStockPrepaymentsAndAdvancesForward()
         ' Whichever side is closed, the stock stays what it was.
+        Dim stock = Function() CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY"))
         For Each type As String In New String() {"2", "3", "1"}
             Documents()
             Db.Exec("INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('2024020301', 1, 'P1', 4, 49)")
-            Dim before As Decimal = CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY"))
+            Dim before As Decimal = stock()
             Dim closing As New CSAccounting With {.EndDate = "2024/12/31", .AccountType = type, .AvgCostType = "0"}
             Assert.Equal("", closing.CreateDataset())
-            Assert.Equal(before, CDec(New CSReport With {.EndDate = "2024/12/31"}.CreateDataset("CS210").Tables("CostData").Rows(0)("QTY")))
+            Assert.Equal(before, stock())
         Next
         Assert.Equal("2024BG01", New PurchaseOrder().CreateDataSet().Tables("PurchaseMaster").Rows(0)("PurchaseID"))
         ' 10 left at February's average cost 12.25: 122.5, stored in decimal(13,0) as 123.

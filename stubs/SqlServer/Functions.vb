@@ -12,8 +12,8 @@ Public Module Functions
         c.CreateFunction(Of Object, Object, Object)("tsql_add", AddressOf Add, True)
         c.CreateFunction(Of Object, Object, Object, Object)("tsql_convert", AddressOf ConvertTo, True)
         c.CreateFunction(Of Object, Object)("tsql_space", Function(n) If(IsNull(n), Nothing, CObj(Space(CInt(Engine.ToNumber(n))))), True)
-        c.CreateFunction(Of Object, Object)("tsql_year", Function(v) If(Engine.ToDate(v) Is Nothing, Nothing, CObj(CLng(CDate(Engine.ToDate(v)).Year))), True)
-        c.CreateFunction(Of Object, Object)("tsql_month", Function(v) If(Engine.ToDate(v) Is Nothing, Nothing, CObj(CLng(CDate(Engine.ToDate(v)).Month))), True)
+        c.CreateFunction(Of Object, Object)("tsql_year", Function(v) DatePart(v, True), True)
+        c.CreateFunction(Of Object, Object)("tsql_month", Function(v) DatePart(v, False), True)
         c.CreateFunction(Of Object, Object, Object)("tsql_scale", Function(v, n) If(TypeOf v Is Double, CObj(CDbl(Math.Round(CDec(v), CInt(n), MidpointRounding.AwayFromZero))), v), True)
     End Sub
 
@@ -24,6 +24,13 @@ Public Module Functions
         Dim x As Object = Engine.ToNumber(a), y As Object = Engine.ToNumber(b)
         If TypeOf x Is Long AndAlso TypeOf y Is Long Then Return CLng(x) + CLng(y)
         Return Convert.ToDouble(x) + Convert.ToDouble(y)
+    End Function
+
+    ''' <summary>YEAR or MONTH of a date; NULL for NULL.</summary>
+    Private Function DatePart(ByVal v As Object, ByVal year As Boolean) As Object
+        Dim d As Object = Engine.ToDate(v)
+        If d Is Nothing Then Return Nothing
+        Return CLng(If(year, CDate(d).Year, CDate(d).Month))
     End Function
 
     Private Function ConvertTo(ByVal type As Object, ByVal v As Object, ByVal style As Object) As Object
