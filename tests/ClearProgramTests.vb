@@ -165,6 +165,19 @@ Public Class ClearProgramTests
     End Sub
 
     <Fact>
+    Public Sub DeliveryUsedByReceiptIsRefusedWithItsDetails()
+        Reset()
+        Db.Exec("INSERT INTO Customer(CustomerID) VALUES ('C1') INSERT INTO Product(ProductID) VALUES ('P1') " &
+                "INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID) VALUES ('D1', '2024/1/5', 'C1') " &
+                "INSERT INTO DeliveryDetail(DeliveryID, SEQ, ProductID) VALUES ('D1', 1, 'P1') " &
+                "INSERT INTO AccountReceivableMaster(ReceiveID, CustomerID) VALUES ('R1', 'C1') " &
+                "INSERT INTO AccountReceivableDetail(ReceiveID, DeliveryID, Balance) VALUES ('R1', 'D1', 10)")
+        Dim texts = Clear("bnDelivery", Sub(f) SetText(f, "txEndDate", "2024/1/31"), DialogResult.Yes)
+        Assert.Contains("清除失敗!!", texts)
+        Assert.Equal("D1", Ids("SELECT DeliveryID FROM DeliveryDetail"))
+    End Sub
+
+    <Fact>
     Public Sub PaymentsFromDatesPickedWithThePickers()
         Reset()
         Db.Exec("INSERT INTO Supplier(SupplierID) VALUES ('A1') INSERT INTO PurchaseMaster(PurchaseID, SupplierID) VALUES ('B1', 'A1') " &
@@ -188,7 +201,7 @@ Public Class ClearProgramTests
         Db.Exec("INSERT INTO Product(ProductID) VALUES ('P1') " &
                 "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate) VALUES ('B1', '2024/1/5') INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate) VALUES ('B2', '2024/1/6') " &
                 "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID) VALUES ('B1', 1, 'P1') INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID) VALUES ('B2', 1, 'P1')")
-        Clear("bnPurchase", Sub(f) SetText(f, "txBegPurchaseID", "B2"), DialogResult.Yes)
+        Clear("bnPurchase", Sub(f) Pick(f, "cboBegPurchaseID", "B2"), DialogResult.Yes)
         Assert.Equal("B1", Ids("SELECT PurchaseID FROM PurchaseMaster"))
         Assert.Equal("B1", Ids("SELECT PurchaseID FROM PurchaseDetail"))
     End Sub

@@ -72,11 +72,18 @@ Public Class clsAccountPayable
         commandQuery.Parameters.Add("@EndID", _EndID)
         commandQuery.Parameters.Add("@BegDate", _BegDate)
         commandQuery.Parameters.Add("@EndDate", _EndDate)
+        Dim transaction As SqlTransaction = Nothing
         Try
             ConnectionString.Open()
+            ' Both deletes commit together: a refused header delete keeps its details too.
+            transaction = ConnectionString.BeginTransaction()
+            commandQuery.Transaction = transaction
             intRowAffect = commandQuery.ExecuteNonQuery()
+            transaction.Commit()
             MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            ClearData = True
         Catch ex As Exception
+            If Not transaction Is Nothing Then transaction.Rollback()
             ' Any exception, from Open or either DELETE, ends here, and Close below still runs
             ' because the error is swallowed.
             MessageBox.Show("清除失敗!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -40,6 +40,7 @@ Public Class clsCustomer
             ConnectionString.Open()
             intRowAffect = commandQuery.ExecuteNonQuery()
             MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            ClearData = True
 
         Catch ex As Exception
             ' Any exception, including a failed Open, shows this message about customers still

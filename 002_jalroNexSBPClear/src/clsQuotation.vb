@@ -65,6 +65,7 @@ Public Class clsQuotation
             ConnectionString.Open()
             intRowAffect = commandQuery.ExecuteNonQuery()
             MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            ClearData = True
         Catch ex As Exception
             ' Every exception, from Open or the DELETE, ends here, and Close below still runs
             ' because the error is swallowed.

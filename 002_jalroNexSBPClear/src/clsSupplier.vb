@@ -34,6 +34,7 @@ Public Class clsSupplier
             sqlConnection1.Open()
             RecordCount = cmd1.ExecuteNonQuery()
             MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            ClearData = True
         Catch ex As Exception
             MessageBox.Show("清除失敗!!" & ControlChars.CrLf & _
             "因為在其它的單據資料檔裡,有廠商的記錄,以致無法清除;請先清除其它單據資料,如:進貨單等。" _

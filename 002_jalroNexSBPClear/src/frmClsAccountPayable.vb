@@ -45,6 +45,7 @@ Public Class frmClsAccountPayable
                     Me.txEndID.Focus()
                 End If
         End Select
+        frmData.Dispose()
     End Sub
 
     Private Sub bnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnOK.Click

@@ -49,6 +49,7 @@ Public Class Session
                     Case &H1 : Batch(New TdsReader(msg))
                     Case &H3 : Rpc(New TdsReader(msg))
                     Case &H6 : w.Done(&HFD, &H20, 0, 0)
+                    Case &HE : Transaction(New TdsReader(msg))
                     Case Else : Exit Do
                 End Select
                 w.Send(stream)
@@ -167,6 +168,20 @@ Public Class Session
         Dim ex As New Engine(Me, w)
         ex.RunBatch(sql, New Dictionary(Of String, Engine.Variable)(StringComparer.OrdinalIgnoreCase))
         Status = "sleeping"
+    End Sub
+
+    ''' <summary>Transaction manager request: begin (5), commit (7) or rollback (8) on the SQLite file.</summary>
+    Private Sub Transaction(ByVal r As TdsReader)
+        SkipHeaders(r)
+        Dim request As Integer = r.U16()
+        Using cmd As SqliteCommand = Conn.CreateCommand()
+            cmd.CommandText = If(request = 5, "BEGIN", If(request = 7, "COMMIT", "ROLLBACK"))
+            cmd.ExecuteNonQuery()
+        End Using
+        Dim id As Byte() = BitConverter.GetBytes(CLng(Spid))
+        w.B(&HE3) : w.U16(11) : w.B(If(request = 5, 8, If(request = 7, 9, 10)))
+        If request = 5 Then w.B(8) : w.Bytes(id) : w.B(0) Else w.B(0) : w.B(8) : w.Bytes(id)
+        w.Done(&HFD, 0, 0, 0)
     End Sub
 
     Private Sub Rpc(ByVal r As TdsReader)
