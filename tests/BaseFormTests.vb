@@ -150,8 +150,10 @@ Public Class BaseFormTests
                    Dim bar As Control = m.Controls.Find("PanelBar", True)(0)
                    lefts.Add(bar.Controls(0).Visible.CompareTo(False))
                    lefts.Add(bar.Controls(1).Left)
+                   GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(bar.Controls(0), New Object() {EventArgs.Empty})
+                   lefts.Add(m.Controls.Find("bnAdd", True)(0).Enabled.CompareTo(False))
                    f.Close()
                End Sub)
-        Assert.Equal(New Integer() {0, 8}, lefts.ToArray())
+        Assert.Equal(New Integer() {0, 8, 1}, lefts.ToArray())
     End Sub
 End Class

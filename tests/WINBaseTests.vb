@@ -17,7 +17,9 @@ Public Class WINBaseTests
     <Fact>
     Public Sub SqlHelperTestsTheLoginAndRefusesAnExistingDatabase()
         Db.Start()
-        Dim ok, wrong, again As Boolean
+        Dim ok, wrong, again, created As Boolean
+        Dim named As String = Path.Combine(Temp(), "jalroNexEBS")
+        Directory.CreateDirectory(named)
         UI.Run(Sub()
                    UI.Texts.Clear()
                    ok = Db.Helper().TestConnection()
@@ -25,10 +27,12 @@ Public Class WINBaseTests
                    h.Password = "wrong"
                    wrong = h.TestConnection()
                    again = Db.Helper().CreateDataBase(Temp(), "SBP")
+                   created = Db.Helper().CreateDataBase(named, "SBPX")
                End Sub)
         Assert.True(ok)
         Assert.False(wrong)
         Assert.False(again)
+        Assert.True(created)
         Assert.Contains(UI.Texts, Function(t) t.Contains("Login failed"))
         Assert.Contains(UI.Texts, Function(t) t.Contains("請到資料庫管理工具中，將SBP資料庫刪除!!"))
     End Sub
@@ -73,6 +77,29 @@ Public Class WINBaseTests
         Next
         SqlClient.SqlConnection.ClearAllPools()
         Assert.Equal("K1", Db.Scalar("SELECT CustomerID FROM Customer"))
+        ' SQLHelper restores a file of the startup folder, whatever its name.
+        Dim named As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "jalroNexEBS")
+        Assert.True(b.BackupDataBase("SBP", named, False, ""))
+        SqlClient.SqlConnection.ClearAllPools()
+        Dim restored As Boolean
+        UI.Run(Sub() restored = Db.Helper().RestoreDataBase("SBP", "jalroNexEBS.HDB"))
+        Assert.True(restored)
+        SqlClient.SqlConnection.ClearAllPools()
+    End Sub
+
+    <Fact>
+    Public Sub ScriptsSplitOnlyOnGOLines()
+        Db.Clear()
+        IO.File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "go.sql"), "INSERT INTO Customer(CustomerID, CustomerAttribName) VALUES ('GO1', 'A|B')" & vbCrLf & "GO" & vbCrLf & "INSERT INTO Customer(CustomerID) VALUES ('GO2')", Text.Encoding.Unicode)
+        Dim loaded As New List(Of Boolean)
+        UI.Run(Sub()
+                   loaded.Add(Backup().AppendData("SBP", "go.sql"))
+                   Db.Exec("DELETE FROM Customer")
+                   loaded.Add(Db.Helper().AppendData("SBP", "go.sql"))
+               End Sub)
+        Assert.Equal(New Boolean() {True, True}, loaded.ToArray())
+        Assert.Equal("A|B", Db.Scalar("SELECT CustomerAttribName FROM Customer WHERE CustomerID = 'GO1'"))
+        Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM Customer")))
     End Sub
 
     <Fact>
@@ -89,6 +116,9 @@ Public Class WINBaseTests
         Assert.Equal(1, b.RestoreDataBase("SBP", file, True, "secret"))
         SqlClient.SqlConnection.ClearAllPools()
         Assert.Equal("K2", Db.Scalar("SELECT CustomerID FROM Customer"))
+        Assert.True(b.BackupDataBase("SBP", file, True, "密碼|1"))
+        SqlClient.SqlConnection.ClearAllPools()
+        Assert.Equal(1, b.RestoreDataBase("SBP", file, True, "密碼|1"))
         Dim notBackup As String = Path.Combine(Temp(), "x.HDB")
         IO.File.WriteAllText(notBackup, "not a backup")
         Assert.Equal(-2, b.RestoreDataBase("SBP", notBackup, False, ""))

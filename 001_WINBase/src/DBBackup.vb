@@ -98,15 +98,15 @@ Public Class DBBackup
         strSQL.Append("CREATE DATABASE [jalroNexEBS] ")
         strSQL.Append("ON ")
         strSQL.Append("( NAME = 'jalroNexEBS_Data', ")
-        strSQL.Append("   FILENAME = '" & installPath.Replace("'", "''") & "\jalroNexEBS_Data.MDF', ")
+        strSQL.Append("   FILENAME = '@InstallPath\jalroNexEBS_Data.MDF', ")
         strSQL.Append("   SIZE = 10, ")
         strSQL.Append("   FILEGROWTH = 5 ) ")
         strSQL.Append("LOG ON ")
         strSQL.Append("( NAME = 'jalroNexEBS_Log', ")
-        strSQL.Append("   FILENAME = '" & installPath.Replace("'", "''") & "\jalroNexEBS_Log.LDF', ")
+        strSQL.Append("   FILENAME = '@InstallPath\jalroNexEBS_Log.LDF', ")
         strSQL.Append("   SIZE = 5MB, ")
         strSQL.Append("   FILEGROWTH = 5MB ) ")
-        strBase = strSQL.ToString.Replace("[jalroNexEBS]", "[" & strDataBase.Replace("]", "]]") & "]").Replace("jalroNexEBS", strDataBase.Replace("'", "''"))
+        strBase = strSQL.ToString.Replace("[jalroNexEBS]", "[" & strDataBase.Replace("]", "]]") & "]").Replace("jalroNexEBS", strDataBase.Replace("'", "''")).Replace("@InstallPath", installPath.Replace("'", "''"))
         Dim conn As SqlConnection
         conn = New SqlConnection(connStr)
 
@@ -148,8 +148,8 @@ Public Class DBBackup
         Dim sbBuffer As String = sReader.ReadToEnd()
         sReader.Close()
 
-        sbBuffer = sbBuffer.Replace("GO", "|")
-        Dim sSp As String() = sbBuffer.Split(New Char() {"|"c})
+        ' Batches are separated by lines holding only GO.
+        Dim sSp As String() = System.Text.RegularExpressions.Regex.Split(sbBuffer, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
 
         Dim i As Int32
 
@@ -375,7 +375,8 @@ Public Class DBBackup
 
     Private Sub SetPassword(ByVal fin As String, ByVal tempFile As String, ByVal password As String)
 
-        For i As Integer = password.Length + 1 To 50
+        ' The password is padded with "|" to a 50-byte header.
+        For i As Integer = System.Text.Encoding.Default.GetByteCount(password) + 1 To 50
             password += "|"
         Next
 
@@ -453,9 +454,7 @@ Public Class DBBackup
         Next
         Dim txtPassword As String
         txtPassword = System.Text.Encoding.Default.GetString(passwordbuffer)
-        txtPassword = txtPassword.Replace("|", "")
-
-        If txtPassword <> Password Then
+        If txtPassword <> Password.PadRight(Password.Length + 50 - System.Text.Encoding.Default.GetByteCount(Password), "|"c) Then
             ' Closing mid-file throws, as the decryptor checks padding it has not reached; the error
             ' is ignored.
             Try

@@ -93,18 +93,18 @@ Public Class SQLHelper
         stSql.Append("CREATE DATABASE [jalroNexEBS] ")
         stSql.Append("ON ")
         stSql.Append("( NAME = 'jalroNexEBS_Data', ")
-        stSql.Append("   FILENAME = '" & Replace(installPath, "'", "''") & "\jalroNexEBS_Data.MDF', ")
+        stSql.Append("   FILENAME = '@InstallPath\jalroNexEBS_Data.MDF', ")
         stSql.Append("   SIZE = 10, ")
         stSql.Append("   FILEGROWTH = 5 ) ")
         stSql.Append("LOG ON ")
         stSql.Append("( NAME = 'jalroNexEBS_Log', ")
-        stSql.Append("   FILENAME = '" & Replace(installPath, "'", "''") & "\jalroNexEBS_Log.LDF', ")
+        stSql.Append("   FILENAME = '@InstallPath\jalroNexEBS_Log.LDF', ")
         stSql.Append("   SIZE = 5MB, ")
         stSql.Append("   FILEGROWTH = 5MB ) ")
 
         ' Every occurrence of the template name is replaced, so a database named Shop gets files
-        ' Shop_Data.MDF and Shop_Log.LDF.
-        Dim strSql = stSql.ToString.Replace("jalroNexEBS", strDataBase)
+        ' Shop_Data.MDF and Shop_Log.LDF; the install path goes in after, as it is.
+        Dim strSql = stSql.ToString.Replace("jalroNexEBS", strDataBase).Replace("@InstallPath", Replace(installPath, "'", "''"))
 
         Dim conn As New System.Data.SqlClient.SqlConnection(strConnection)
         Dim cmdSql As New System.Data.SqlClient.SqlCommand(strSql, conn)
@@ -134,8 +134,8 @@ Public Class SQLHelper
     End Function
 
     ''' <summary>
-    ''' Reads a UTF-16 script from the startup folder. Every "GO" and "|" in the text splits
-    ''' batches, so neither may appear elsewhere in the script.
+    ''' Reads a UTF-16 script from the startup folder. Each line holding only "GO" splits
+    ''' batches.
     ''' </summary>
     Public Function AppendData(ByVal dataBase As String, ByVal fileName As String) As Boolean
         Dim result As Boolean = False
@@ -146,9 +146,8 @@ Public Class SQLHelper
         Dim objSR As New System.IO.StreamReader(filePath, System.Text.Encoding.Unicode, False)
         Dim stSql As String = objSR.ReadToEnd()
         objSR.Close()
-        stSql = stSql.Replace("GO", "|")
 
-        Dim arrSql() As String = stSql.Split(CChar("|"))
+        Dim arrSql() As String = System.Text.RegularExpressions.Regex.Split(stSql, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
 
         Dim conn As New System.Data.SqlClient.SqlConnection(strConnection)
         Dim cmdSql As New System.Data.SqlClient.SqlCommand
@@ -187,12 +186,13 @@ Public Class SQLHelper
 
         Dim filePath As String = Application.StartupPath & "\" & fileName
 
-        Dim strSql = "RESTORE DATABASE [jalroNexEBS] FROM  DISK ='" & filePath.Replace("'", "''") & "' " & _
+        Dim strSql = "RESTORE DATABASE [jalroNexEBS] FROM  DISK =@file " & _
                      "WITH REPLACE "
         strSql = strSql.ToString.Replace("jalroNexEBS", Replace(dataBase, "]", "]]"))
 
         Dim conn As New System.Data.SqlClient.SqlConnection(strConnection)
         Dim cmdSql As New System.Data.SqlClient.SqlCommand(strSql, conn)
+        cmdSql.Parameters.AddWithValue("@file", filePath)
         Try
             conn.Open()
             cmdSql.ExecuteNonQuery()

@@ -75,8 +75,8 @@ Partial Public Class ucMenu
 #Region " Event Handle "
 
     Private Sub bnLookup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnLookup.Click
-        ' Only the mode changes here; the buttons follow on the next InitMenu call.
         actionMode = FormActionMode.Brows
+        SetMenuState()
     End Sub
 
     Private Sub bnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnLoad.Click

@@ -124,8 +124,9 @@ Partial Public Class ucTreeView
         If Not isHeightLight Then
             Dim Color1 As Color = Color.FromArgb(210, 212, 213)
             Dim Color2 As Color = Color.FromArgb(244, 241, 240)
-            Dim LB1 As New LinearGradientBrush(LineS, LineE, Color1, Color2)
-            Pen1 = New Pen(LB1)
+            Using LB1 As New LinearGradientBrush(LineS, LineE, Color1, Color2)
+                Pen1 = New Pen(LB1)
+            End Using
         Else
             Dim Color3 As Color = Color.FromArgb(202, 202, 203)
             Pen1 = New Pen(Color3)
@@ -133,7 +134,10 @@ Partial Public Class ucTreeView
         Pen1.Width = PenWidth
         ' Drawn through CreateGraphics, so the next Paint overwrites it. A 28-wide pen centred
         ' on y=15 covers rows 1 to 29.
-        Panel1.CreateGraphics.DrawLine(Pen1, LineS, LineE)
+        Using g As Graphics = Panel1.CreateGraphics
+            g.DrawLine(Pen1, LineS, LineE)
+        End Using
+        Pen1.Dispose()
         ' The title is always drawn in the normal colour, whatever isHeightLight is.
         GrawString(False)
     End Sub
@@ -150,7 +154,11 @@ Partial Public Class ucTreeView
         End If
         ' x=28 clears PictureBox1 (x 8 to 17). y = (22 - ItemFontSize) / 2, which is 6.5 at
         ' the default size 9.
-        Panel1.CreateGraphics.DrawString(_itemText, Font1, New SolidBrush(textColor), 28, (FontSize - ItemFontSize) / 2)
+        Using g As Graphics = Panel1.CreateGraphics, textBrush As New SolidBrush(textColor)
+            g.DrawString(_itemText, Font1, textBrush, 28, (FontSize - ItemFontSize) / 2)
+        End Using
+        Font1.Dispose()
+        SF1.Dispose()
     End Sub
     Private Sub ucTreeView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not CBool(_isShowTreeView) Then

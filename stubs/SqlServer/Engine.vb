@@ -85,11 +85,11 @@ Public Class Engine
         Return New SqlError(50000, m)
     End Function
 
-    ''' <summary>Creates the database and runs a script file on it, its batches split on "GO" as WINBase's AppendData splits them.</summary>
+    ''' <summary>Creates the database and runs a script file on it, its batches split on lines holding only "GO" as WINBase's AppendData splits them.</summary>
     Public Shared Sub LoadScript(ByVal db As String, ByVal file As String)
         Dim s As New Session(Nothing, 0)
         s.UseDatabase(db)
-        For Each batch In IO.File.ReadAllText(file).Split(New String() {"GO"}, StringSplitOptions.None)
+        For Each batch In Regex.Split(IO.File.ReadAllText(file), "^\s*GO\s*$", RegexOptions.Multiline)
             If batch.Trim() <> "" Then Call New Engine(s, New TdsWriter).RunText(batch, New Dictionary(Of String, Variable)(StringComparer.OrdinalIgnoreCase))
         Next
         s.Conn.Close()
@@ -175,7 +175,11 @@ Public Class Engine
             Dim name As String = p.ProcedureReference.Name.BaseIdentifier.Value
             Command("DELETE FROM __procs WHERE name = @n; INSERT INTO __procs(name, body) VALUES (@n, @b)", Nothing, "@n", name.ToLower(), "@b", text).ExecuteNonQuery()
         ElseIf TypeOf st Is CreateDatabaseStatement Then
-            CreateDatabase(CType(st, CreateDatabaseStatement).DatabaseName.Value)
+            Dim cd As CreateDatabaseStatement = CType(st, CreateDatabaseStatement)
+            For Each o In cd.FileGroups.SelectMany(Function(g) g.FileDeclarations).Concat(cd.LogOn).SelectMany(Function(d) d.Options).OfType(Of FileNameFileDeclarationOption)()
+                If Not Directory.Exists(Path.GetDirectoryName(DiskPath(o.OSFileName.Value))) Then Throw New SqlError(5133, "Directory lookup for the file """ & o.OSFileName.Value & """ failed with the operating system error 3(The system cannot find the path specified.).")
+            Next
+            CreateDatabase(cd.DatabaseName.Value)
         ElseIf TypeOf st Is BackupDatabaseStatement Then
             Dim bk As BackupDatabaseStatement = CType(st, BackupDatabaseStatement)
             Backup(NameOf_(bk.DatabaseName, vars), CStr(Evaluate(bk.Devices(0).PhysicalDevice, vars)))
