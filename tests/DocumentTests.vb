@@ -73,8 +73,9 @@ Public Class DocumentTests
     <Fact>
     Public Sub StockCountBooksTheDifferencesAsAPurchase()
         Reset()
-        Db.Exec("INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, PurchaseProperty) VALUES ('B1', '2024/1/5', '1') " &
-                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('B1', 1, 'P1', 10, 100)")
+        Db.Exec("INSERT INTO Product(ProductID) VALUES ('P2') INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, PurchaseProperty) VALUES ('B1', '2024/1/5', '1') " &
+                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('B1', 1, 'P1', 10, 100) " &
+                "INSERT INTO PurchaseDetail(PurchaseID, SEQ, ProductID, PurchaseQuantity, PurchaseAmount) VALUES ('B1', 2, 'P2', 3, 30)")
         Dim ad As New AdjustOrder With {.EndDate = "2024/2/1"}
         Dim no As String = ad.AddAdjustNo("2024/2/1")
         Assert.True(ad.InsertAdjustMaster(no, "2024/2/1"))
@@ -83,12 +84,16 @@ Public Class DocumentTests
         ad = New AdjustOrder With {.BegID = no, .EndID = no}
         Dim ds As DataSet = ad.CreateDataSet()
         ds.Tables("AdjustDetail").Rows(0)("AdjustQTY") = 12D
+        ds.Tables("AdjustDetail").Rows(1)("AdjustQTY") = 1D
+        ds.Tables("AdjustMaster").Rows(0)("Notes") = "count"
         Assert.True(Save(ad, ds), ad.GetMessage(False))
+        Assert.Equal("count", Db.Scalar("SELECT Notes FROM AdjustMaster"))
         Dim pid As String = ""
         Assert.Equal("", ad.InsertInventory(no, pid))
         Dim booked As DataSet = New PurchaseOrder With {.BegID = pid, .EndID = pid, .IsPurchase = False}.CreateDataSet()
         Assert.Equal("4", booked.Tables("PurchaseMaster").Rows(0)("PurchaseProperty"))
         Assert.Equal(2D, CDec(booked.Tables("PurchaseDetail").Rows(0)("PurchaseQuantity")))
+        Assert.Equal("1,2", String.Join(",", booked.Tables("PurchaseDetail").Rows.Cast(Of DataRow).Select(Function(r) r("SEQ"))))
     End Sub
 
     <Fact>
@@ -152,6 +157,7 @@ Public Class DocumentTests
         Dim bill As String = iv.AddInvoiceBill("")
         AddRow(ds.Tables("InvoiceMaster"), "InvoiceBill", bill, "InvoiceNo", "AB00000001", "DBType", "3", "InvoiceDate", "2024/03/01", "CustomerID", "C1", "SumSaleAMT", 100D, "SumTax", 5D, "SumAMT", 105D)
         AddRow(ds.Tables("InvoiceDetail"), "InvoiceBill", bill, "SEQ", 1, "ProductID", "P1", "QTY", 2D, "Price", 50D, "SaleAMT", 100D)
+        AddRow(ds.Tables("InvoiceDetail"), "InvoiceBill", bill, "SEQ", 2, "ProductID", "P1", "QTY", 2D, "Price", 50D, "SaleAMT", 100D)
         Assert.True(Save(iv, ds), iv.GetMessage(False))
         Assert.False(iv.CheckInvoiceNo("AB00000001"))
         Assert.Equal("AB00000002", iv.MaxInvoiceNo("AB"))
@@ -159,6 +165,6 @@ Public Class DocumentTests
         Dim t As DataTable = New IV100 With {.DBType = "3"}.CreateRPTDataSet("IV100T").Tables("IV100")
         Assert.Equal(1, t.Rows.Count)
         Assert.Equal(0, New IV100 With {.DBType = "2"}.CreateRPTDataSet("IV100T").Tables("IV100").Rows.Count)
-        Assert.Equal(1, New IV100 With {.DBType = "0"}.CreateRPTDataSet("IV100D").Tables("IV100").Rows.Count)
+        Assert.Equal(2, New IV100 With {.DBType = "0"}.CreateRPTDataSet("IV100D").Tables("IV100").Rows.Count)
     End Sub
 End Class

@@ -41,11 +41,12 @@ Public Class ReportTests
         Dim ap As New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}
         Dim r As DataRow = ap.CreateDsAP230().Tables("AP230").Rows(0)
         Assert.Equal(New Decimal() {60, 50, 30, 80}, New Decimal() {CDec(r("APBeginning")), CDec(r("APPeriod")), CDec(r("APPay")), CDec(r("APBalance"))})
+        Assert.Equal(80D, CDec(ap.CreateDsAP230().Tables("AP230").Rows(0)("APBalance")))
         Assert.Equal(1, New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDataSet("AP210").Tables("AP210").Rows.Count)
         Assert.Equal(2, New APReport With {.UnPaid = True, .BegPurchaseDate = "", .EndPurchaseDate = ""}.CreateDataSet("AP220").Tables("PurchaseMaster").Rows.Count)
         Assert.Equal(1, New APReport With {.SupplierName = "乙"}.CreateDataSet("AP240").Tables("AP240").Rows.Count)
         ' V0 has only an opening balance, so its row is added after the others.
-        Db.Exec("INSERT INTO Supplier(SupplierID, SupplierAttribName) VALUES ('V0', '丙') INSERT INTO Supplier(SupplierID, SupplierAttribName) VALUES ('V2', '丁') " &
+        Db.Exec("INSERT INTO Supplier(SupplierID) VALUES ('V0') INSERT INTO Supplier(SupplierID, SupplierAttribName) VALUES ('V2', '丁') " &
                 "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B0', '2024/1/8', 'V0', 7, 0) " &
                 "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B2', '2024/1/9', 'V2', 9, 0) " &
                 "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B3', '2024/2/9', 'V2', 1, 0)")
@@ -56,10 +57,14 @@ Public Class ReportTests
     <Fact>
     Public Sub ReceivableReportsBalanceAndAging()
         Documents()
-        Dim r As DataRow = New ARReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDsAR230().Tables("AR230").Rows(0)
+        Dim february As New ARReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}
+        Dim r As DataRow = february.CreateDsAR230().Tables("AR230").Rows(0)
         Assert.Equal(New Decimal() {0, 100, 40, 60}, New Decimal() {CDec(r("ARBeginning")), CDec(r("ARPeriod")), CDec(r("ARReceive")), CDec(r("ARBalance"))})
-        Dim aging As DataRow = New ARReport With {.Year = "2024", .Month = "4"}.CreateDsAR250().Tables("AR250").Rows(0)
+        Assert.Equal(60D, CDec(february.CreateDsAR230().Tables("AR230").Rows(0)("ARBalance")))
+        Dim april As New ARReport With {.Year = "2024", .Month = "4"}
+        Dim aging As DataRow = april.CreateDsAR250().Tables("AR250").Rows(0)
         Assert.Equal(New Decimal() {0, 0, 60, 0, 0, 60}, New Decimal() {CDec(aging("AR0030")), CDec(aging("AR3160")), CDec(aging("AR6190")), CDec(aging("AR9120")), CDec(aging("AR1200")), CDec(aging("ARBalance"))})
+        Assert.Equal(60D, CDec(april.CreateDsAR250().Tables("AR250").Rows(0)("ARBalance")))
         Dim ar As New ARReport With {.BegDate = "", .EndDate = ""}
         Assert.Equal(1, ar.CreateDataSet("AR210").Tables("AR210").Rows.Count)
         Dim lines As DataTable = New ARReport With {.BegDeliveryDate = "", .EndDeliveryDate = "", .UnReceive = True}.CreateDataSet("AR221").Tables("AR221")
@@ -67,6 +72,10 @@ Public Class ReportTests
         Assert.True(lines.Columns.Contains("Notes"))
         Assert.Equal(1, New ARReport().CreateDataSet("AR240").Tables("AR240").Rows.Count)
         Assert.Equal(20D, CDec(New ARReport().CreateDsAR290().Tables("AR290").Rows(0)("AboveAMT")))
+        ' C2 has no short name and an opening balance from January.
+        Db.Exec("INSERT INTO Customer(CustomerID) VALUES ('C2') INSERT INTO DeliveryMaster(DeliveryID, DeliveryDate, CustomerID, AccountReceivable, Received) VALUES ('D0', '2024/1/9', 'C2', 8, 0)")
+        Dim daily As DataTable = New ARReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDsAR280().Tables("AR280")
+        Assert.Equal(8D, CDec(daily.Select("CustomerID = 'C2'")(0)("ARBegging")))
     End Sub
 
     <Fact>

@@ -64,7 +64,7 @@ Public Class WebShopTests
         t.OrderEndDate = "2024/1/31"
         Db.Exec("INSERT INTO Product(ProductID, ProductName, HProductID, HItemSpec) VALUES ('P1', '茶杯', 'H1', '紅')")
         Db.Exec("INSERT INTO [Order] VALUES ('W0001', '2024/1/10', '12345678', '大華公司', '王先生', '02-1', '0912', '台北', 105, 100, 5, 'C') " &
-             "INSERT INTO [Order_Detail] VALUES (1, 'W0001', 'H1', '紅', 50, 2)", web)
+             "INSERT INTO [Order_Detail] VALUES (1, 'W0001', 'H9', '綠', 10, 1) INSERT INTO [Order_Detail] VALUES (2, 'W0001', 'H1', '紅', 50, 2)", web)
         Assert.Equal(1, t.ShiftOrder())
         Assert.Equal("12345678", New DeliveryOrder().CreateDataSet().Tables("DeliveryMaster").Rows(0)("CustomerID"))
         Assert.Equal("大華公司", Db.Scalar("SELECT CustomerName FROM Customer"))

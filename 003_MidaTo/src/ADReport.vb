@@ -42,7 +42,7 @@ Public Class ADReport
         Set(ByVal Value As String)
             ' IIf evaluates both branches, so the stored procedure runs even when Value is a valid
             ' date. A non-date falls back to the earliest adjustment date.
-            mstrBegDate = IIf(IsDate(Value), Value, RunStoreProcedure("Min")).ToString()
+            mstrBegDate = CStr(IIf(IsDate(Value), Value, RunStoreProcedure("Min")))
             If Not IsDate(mstrBegDate) Then mstrBegDate = "1911/01/01"
             mstrBegDate = Format(mstrBegDate, "Short Date")
         End Set
@@ -52,7 +52,7 @@ Public Class ADReport
             Return mstrEndDate
         End Get
         Set(ByVal Value As String)
-            mstrEndDate = IIf(IsDate(Value), Value, RunStoreProcedure("Max")).ToString()
+            mstrEndDate = CStr(IIf(IsDate(Value), Value, RunStoreProcedure("Max")))
             If Not IsDate(mstrEndDate) Then mstrEndDate = "9999/12/31"
             mstrEndDate = Format(mstrEndDate, "Short Date")
         End Set

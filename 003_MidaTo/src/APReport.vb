@@ -81,7 +81,7 @@ Public Class APReport
         Set(ByVal Value As String)
             ' Same fallback rule as BegDate, but the earliest date comes from purchase dates
             ' instead of pay dates.
-            mstrBegDate = IIf(IsDate(Value), Value, RunStoreProcedure2("Min")).ToString()
+            mstrBegDate = CStr(IIf(IsDate(Value), Value, RunStoreProcedure2("Min")))
             If Not IsDate(mstrBegDate) Then mstrBegDate = "1911/01/01"
             mstrBegDate = Format(mstrBegDate, "Short Date")
         End Set
@@ -94,7 +94,7 @@ Public Class APReport
 
         Set(ByVal Value As String)
             ' Same fallback rule as EndDate, but the latest date comes from purchase dates.
-            mstrEndDate = IIf(IsDate(Value), Value, RunStoreProcedure2("Max")).ToString()
+            mstrEndDate = CStr(IIf(IsDate(Value), Value, RunStoreProcedure2("Max")))
             If Not IsDate(mstrEndDate) Then mstrEndDate = "9999/12/31"
             mstrEndDate = Format(mstrEndDate, "Short Date")
         End Set
@@ -191,6 +191,7 @@ Public Class APReport
         If mstrSupplier <> "" Then strSQL = strSQL + "And Supplier.SupplierAttribName LIKE @SupplierName "
         cmdSQL1.CommandText = strSQL
         cmdSQL1.Connection = cnKS
+        cmdSQL1.Parameters.Clear()
         cmdSQL1.Parameters.Add(New SqlClient.SqlParameter("@sDate", SqlDbType.DateTime, 8, "PurchaseDate"))
         ' LIKE here gets mstrSupplier without added wildcards. It matches the whole name unless
         ' the value carries its own % or _.
@@ -201,6 +202,7 @@ Public Class APReport
         If mstrSupplier <> "" Then strSQL = strSQL + "And Supplier.SupplierAttribName LIKE @SupplierName "
         cmdSQL2.CommandText = strSQL
         cmdSQL2.Connection = cnKS
+        cmdSQL2.Parameters.Clear()
         cmdSQL2.Parameters.Add(New SqlClient.SqlParameter("@sDate", SqlDbType.DateTime, 8, "PayDate"))
         cmdSQL2.Parameters.Add(New SqlClient.SqlParameter("@SupplierName", SqlDbType.NVarChar, 10, "SupplierAttribName"))
         cnKS.ConnectionString = strConnectionString
@@ -223,7 +225,7 @@ Public Class APReport
             If intRowIndex = -1 Then
                 drNew = tblPayment.NewRow()
                 drNew("SupplierID") = sqlReader.GetString(1)
-                drNew("SupplierAttribName") = sqlReader.GetString(2)
+                drNew("SupplierAttribName") = sqlReader(2)
                 drNew("APBeginning") = 0
                 drNew("APPeriod") = 0
                 drNew("APPay") = 0
@@ -261,7 +263,7 @@ Public Class APReport
             If intRowIndex = -1 Then
                 drNew = tblPayment.NewRow()
                 drNew("SupplierID") = sqlReader.GetString(1)
-                drNew("SupplierAttribName") = sqlReader.GetString(2)
+                drNew("SupplierAttribName") = sqlReader(2)
                 drNew("APBeginning") = 0
                 drNew("APPeriod") = 0
                 drNew("APPay") = 0
@@ -339,7 +341,7 @@ Public Class APReport
                 If intRowIndex = -1 Then
                     drNew = tblPayment.NewRow
                     drNew("SupplierID") = dr.GetString(0)
-                    drNew("SupplierAttribName") = dr.GetString(1)
+                    drNew("SupplierAttribName") = dr(1)
                     ' A supplier with an opening balance but no purchases in range still gets one
                     ' row, with zero amounts, so its balance appears on the report.
                     drNew("PurchaseProperty") = "1"

@@ -343,6 +343,7 @@ Public Class ARReport
 
         cmdSQL1.CommandText = strSQL.ToString
         cmdSQL1.Connection = cnKS
+        cmdSQL1.Parameters.Clear()
         cmdSQL1.Parameters.Add(New SqlParameter("@sDate", SqlDbType.DateTime, 8, "DeliveryDate"))
         cmdSQL1.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 10, "CustomerAttribName"))
 
@@ -354,6 +355,7 @@ Public Class ARReport
 
         cmdSQL2.CommandText = strSQL.ToString
         cmdSQL2.Connection = cnKS
+        cmdSQL2.Parameters.Clear()
         cmdSQL2.Parameters.Add(New SqlParameter("@sDate", SqlDbType.DateTime, 8, "ReceiveDate"))
         cmdSQL2.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 10, "CustomerAttribName"))
 
@@ -379,7 +381,7 @@ Public Class ARReport
             If intPosition = -1 Then
                 drAR = dtAR.NewRow
                 drAR.Item("CustomerID") = drARReport.GetString(1)
-                drAR.Item("CustomerAttribName") = drARReport.GetString(2)
+                drAR.Item("CustomerAttribName") = drARReport(2)
                 drAR.Item("ARBeginning") = 0
                 drAR.Item("ARPeriod") = 0
                 drAR.Item("ARReceive") = 0
@@ -412,7 +414,7 @@ Public Class ARReport
             If intPosition = -1 Then
                 drAR = dtAR.NewRow
                 drAR.Item("CustomerID") = drARReport.GetString(1)
-                drAR.Item("CustomerAttribName") = drARReport.GetString(2)
+                drAR.Item("CustomerAttribName") = drARReport(2)
                 drAR.Item("ARBeginning") = 0
                 drAR.Item("ARPeriod") = 0
                 drAR.Item("ARReceive") = 0
@@ -468,6 +470,7 @@ Public Class ARReport
 
         cmdSQL.CommandText = strSQL.ToString
         cmdSQL.Connection = cnKS
+        cmdSQL.Parameters.Clear()
         cmdSQL.Parameters.Add(New SqlParameter("@sDate", SqlDbType.DateTime, 8, "DeliveryDate"))
         cmdSQL.Parameters.Add(New SqlParameter("@BegID", SqlDbType.VarChar, 10, "CustomerID"))
         cmdSQL.Parameters.Add(New SqlParameter("@EndID", SqlDbType.VarChar, 10, "CustomerID"))
@@ -505,7 +508,7 @@ Public Class ARReport
             If intPosition = -1 Then
                 drAR = dtAR.NewRow
                 drAR.Item("CustomerID") = drARReport.GetString(1)
-                drAR.Item("CustomerAttribName") = drARReport.GetString(2)
+                drAR.Item("CustomerAttribName") = drARReport(2)
                 drAR.Item("AR0030") = 0
                 drAR.Item("AR3160") = 0
                 drAR.Item("AR6190") = 0
@@ -601,7 +604,7 @@ Public Class ARReport
                     If intPosition = -1 Then
                         dr = dt.NewRow
                         dr("CustomerID") = drReader.GetString(0)
-                        dr("CustomerAttribName") = drReader.GetString(1)
+                        dr("CustomerAttribName") = drReader(1)
                         ' A customer with an opening balance but no delivery in the period still
                         ' gets a line: a row with zero amounts that carries only ARBegging.
                         dr("DeliveryProperty") = "1"

@@ -152,7 +152,6 @@ Public Class AdjustOrder
         cn.Open()
 
         sb.Remove(0, sb.Length)
-        ' The master adapter gets insert and delete commands only.
         sb.Append("INSERT INTO AdjustMaster(AdjustNo, AdjustDate, Notes) ")
         sb.Append("VALUES (@AdjustNo, @AdjustDate, @Notes) ")
         cmd = New SqlCommand(sb.ToString, cn)
@@ -164,6 +163,12 @@ Public Class AdjustOrder
         cmd = New SqlCommand(sb.ToString, cn)
         Call SetCmd(cmd)
         sdaAdjustMaster.DeleteCommand = cmd
+
+        sb.Remove(0, sb.Length)
+        sb.Append("UPDATE AdjustMaster SET AdjustDate = @AdjustDate, Notes = @Notes WHERE (AdjustNo = @AdjustNo) ")
+        cmd = New SqlCommand(sb.ToString, cn)
+        Call SetCmd(cmd)
+        sdaAdjustMaster.UpdateCommand = cmd
 
         sb.Remove(0, sb.Length)
         ' Original row values are used, so a line whose key was edited in memory still deletes its
@@ -369,9 +374,8 @@ Public Class AdjustOrder
 
                         FlagSuccessAddData = False
                         Do Until FlagSuccessAddData = True
-                            ' SEQ grows by the row index, not by one; rows 0, 1, 2, 3 get SEQ 0,
-                            ' 1, 3, 6.
-                            FullSeq += SeqCnt
+                            ' Each try takes the next SEQ, so the lines get 1, 2, 3 and so on.
+                            FullSeq += 1
 
                             cmdSQL.Parameters.Clear()
                             cmdSQL.Parameters.Add("@PurchaseID", PurchaseID)

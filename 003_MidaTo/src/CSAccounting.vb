@@ -140,7 +140,7 @@ Public Class CSAccounting
 
         cmd.CommandType = CommandType.StoredProcedure
         cmdSelect.CommandType = CommandType.StoredProcedure
-        ' An exception ends the loop with no error reported. Updates that already ran stay in
+        ' An exception ends the loop and reaches the caller. Updates that already ran stay in
         ' place.
         Try
             da.Fill(ds)
@@ -158,6 +158,7 @@ Public Class CSAccounting
                 cmd.ExecuteNonQuery()
             Next
         Catch ex As Exception
+            Throw
         Finally
         End Try
     End Sub
@@ -189,6 +190,7 @@ Public Class CSAccounting
                 cmd.ExecuteNonQuery()
             Next
         Catch ex As Exception
+            Throw
         Finally
         End Try
     End Sub
@@ -335,9 +337,10 @@ Public Class CSAccounting
                     End With
                     Try
                         ' Repeats the insert until the procedure reports at least one affected
-                        ' row.
+                        ' row; an error reaches the caller.
                         boolRet = (.ExecuteNonQuery >= 1)
                     Catch ex As Exception
+                        Throw
                     End Try
                 Loop Until boolRet
             Next i
@@ -372,9 +375,10 @@ Public Class CSAccounting
                     End With
                     Try
                         ' Repeats the insert until the procedure reports at least one affected
-                        ' row.
+                        ' row; an error reaches the caller.
                         boolRet = (.ExecuteNonQuery >= 1)
                     Catch ex As Exception
+                        Throw
                     End Try
                 Loop Until boolRet
             Next i

@@ -345,7 +345,7 @@ Public Class IV100
                 Select Case mstrDBType
                     Case "0"
                         strSQL.Append(SQLString_Delivery2)
-                        strSQL.Append("UNION ")
+                        strSQL.Append("UNION ALL ")
                         strSQL.Append(SQLString_Purchase2)
                     Case "2"
                         strSQL.Append(SQLString_Purchase2)

@@ -55,7 +55,7 @@ Public Class PurchaseReport
             ' IIf evaluates both arguments, so sp_GetPurchaseDate runs with "Min" on every set,
             ' even when Value is already a date. A non-date Value takes that procedure's result
             ' instead.
-            mstrBegDate = IIf(IsDate(Value), Value, RunStoreProcedure("Min")).ToString
+            mstrBegDate = CStr(IIf(IsDate(Value), Value, RunStoreProcedure("Min")))
             ' The lookup gives Nothing when the procedure call fails, because its errors are
             ' swallowed. A result that is not a date falls back to 1911/01/01 here.
             If IsDate(mstrBegDate) = False Then mstrBegDate = "1911/01/01"
@@ -72,7 +72,7 @@ Public Class PurchaseReport
         Set(ByVal Value As String)
             ' As with BegDate, the "Max" lookup runs on every set, and a non-date Value takes its
             ' result.
-            mstrEndDate = IIf(IsDate(Value), Value, RunStoreProcedure("Max")).ToString
+            mstrEndDate = CStr(IIf(IsDate(Value), Value, RunStoreProcedure("Max")))
             If IsDate(mstrEndDate) = False Then mstrEndDate = "9999/12/31"
             mstrEndDate = Format(mstrEndDate, "Short Date")
         End Set

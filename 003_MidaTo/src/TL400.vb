@@ -559,7 +559,8 @@ Public Class TL400
                         ' An error sets the result to -1 and the loop goes on with the next
                         ' order.
                         If cmd3.ExecuteNonQuery >= 1 Then
-                            RowsAffected += 1
+                            ' An earlier order's error (-1) stays the result.
+                            If RowsAffected <> -1 Then RowsAffected += 1
                             dvOrderDetail.RowFilter = "Order_ID='" & Replace(OrderID, "'", "''") & "'"
                             ' Sequence numbers restart at 1 for each delivery order.
                             DeliverySEQID = 0
@@ -573,7 +574,7 @@ Public Class TL400
                                 ' and spec. An empty mapping skips the line before
                                 ' DeliverySEQID is raised, so sequence numbers stay
                                 ' consecutive.
-                                InvNo = CStr(dvProduct(0)("ProductID"))
+                                InvNo = If(dvProduct.Count > 0, CStr(dvProduct(0)("ProductID")), "")
                                 If InvNo = "" Then
                                     GoTo SkipIt
                                 Else

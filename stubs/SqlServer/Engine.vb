@@ -46,6 +46,7 @@ Public Class Engine
             If name.ToLower() = "sp_executesql" Then
                 Dim vars As New Dictionary(Of String, Variable)(StringComparer.OrdinalIgnoreCase)
                 For Each a In args.Skip(2)
+                    If vars.ContainsKey(a.Name) Then Throw New SqlError(134, "The variable name '" & a.Name & "' has already been declared. Variable names must be unique within a query batch or stored procedure.", 15)
                     If a.Missing Then Throw New SqlError(8178, "The parameterized query '(" & CStr(args(1).Value) & ")" & CStr(args(0).Value) & "' expects the parameter '" & a.Name & "', which was not supplied.")
                     vars(a.Name) = a
                 Next
