@@ -45,6 +45,8 @@ Public Class ReportTests
         Assert.Equal(1, New APReport With {.BegDate = "2024/2/1", .EndDate = "2024/2/29"}.CreateDataSet("AP210").Tables("AP210").Rows.Count)
         Assert.Equal(2, New APReport With {.UnPaid = True, .BegPurchaseDate = "", .EndPurchaseDate = ""}.CreateDataSet("AP220").Tables("PurchaseMaster").Rows.Count)
         Assert.Equal(1, New APReport With {.SupplierName = "乙"}.CreateDataSet("AP240").Tables("AP240").Rows.Count)
+        Db.Exec("UPDATE Supplier SET SupplierAttribName = '乙一二三四五六七八九'")
+        Assert.Equal(1, New APReport With {.SupplierName = "乙一二三四五六七八"}.CreateDataSet("AP240").Tables("AP240").Rows.Count)
         ' V0 has only an opening balance, so its row is added after the others.
         Db.Exec("INSERT INTO Supplier(SupplierID) VALUES ('V0') INSERT INTO Supplier(SupplierID, SupplierAttribName) VALUES ('V2', '丁') " &
                 "INSERT INTO PurchaseMaster(PurchaseID, PurchaseDate, SupplierID, AccountPayable, Paid) VALUES ('B0', '2024/1/8', 'V0', 7, 0) " &
@@ -115,16 +117,24 @@ Public Class ReportTests
     <Fact>
     Public Sub SalesReports()
         Documents()
+        Db.Exec("UPDATE DeliveryMaster SET InvoiceDate = NULL")
         Dim dl As New DeliveryReport With {.BegDate = "", .EndDate = ""}
         Assert.Equal("螺絲", dl.CreateDataSet("DL210").Tables("DeliveryMaster").Rows(0)("ProductName"))
         Assert.Equal(4D, CDec(dl.CreateDataSet("DL220").Tables("DL220").Rows(0)("SAQty")))
         Assert.Equal(100D, CDec(dl.CreateDataSet("DL230").Tables("DL230").Rows(0)("SalesAmount")))
         Assert.Equal(1, dl.CreateDataSet("DL240").Tables("DeliveryMaster").Rows.Count)
+        ' A name filter of nine characters still matches within the ten-character name.
+        Db.Exec("UPDATE Customer SET CustomerAttribName = '甲乙丙丁戊己庚辛壬癸'")
+        Dim name As String = "甲乙丙丁戊己庚辛壬"
+        Assert.Equal(1, New DeliveryReport With {.BegDate = "", .EndDate = "", .CustomerName = name}.CreateDataSet("DL210").Tables("DeliveryMaster").Rows.Count)
+        Assert.Equal(1, New DeliveryOrder With {.CustomerName = name}.CreateDataSet().Tables("DeliveryMaster").Rows.Count)
+        Assert.Equal(1, New AccountReceiveable With {.CustomerName = name}.CreateDataSet().Tables("AccountReceivableMaster").Rows.Count)
     End Sub
 
     <Fact>
     Public Sub PurchaseReportsWithInvoiceRange()
         Documents()
+        Db.Exec("UPDATE PurchaseMaster SET InvoiceDate = NULL")
         Dim pr As New PurchaseReport With {.BegDate = "", .EndDate = "", .BegInv = "AA02", .EndInv = "AA02"}
         Assert.Equal(0, pr.CreateDataSet("PurchaseReport").Tables("PurchaseMaster").Rows.Count)
         pr = New PurchaseReport With {.BegDate = "", .EndDate = "", .BegInv = "AA01", .EndInv = "AA01"}

@@ -330,7 +330,7 @@ Public Class APReport
         strSQL += "GROUP  BY PurchaseMaster.SupplierID,SupplierAttribName"
         cmdSQLCommand = New SqlClient.SqlCommand(strSQL, cnSQL)
         cmdSQLCommand.Parameters.Add("@BegDate", SqlDbType.DateTime, 10)
-        cmdSQLCommand.Parameters.Add("@SupplierName", SqlDbType.NVarChar, 10)
+        cmdSQLCommand.Parameters.Add("@SupplierName", SqlDbType.NVarChar, 12)
         cmdSQLCommand.Parameters("@BegDate").Value = mstrBegDate
         cmdSQLCommand.Parameters("@SupplierName").Value = mstrSupplier
         dr = cmdSQLCommand.ExecuteReader(CommandBehavior.CloseConnection)
@@ -374,7 +374,7 @@ Public Class APReport
             .Parameters.Add("@EndID", SqlDbType.VarChar, 10)
             .Parameters.Add("@BegDate", SqlDbType.DateTime, 8)
             .Parameters.Add("@EndDate", SqlDbType.DateTime, 8)
-            .Parameters.Add("@SupplierName", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@SupplierName", SqlDbType.NVarChar, 12)
             .Parameters("@BegID").Value = mstrBegID
             .Parameters("@EndID").Value = mstrEndID
             .Parameters("@BegDate").Value = mstrBegDate

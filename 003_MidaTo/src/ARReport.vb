@@ -345,7 +345,7 @@ Public Class ARReport
         cmdSQL1.Connection = cnKS
         cmdSQL1.Parameters.Clear()
         cmdSQL1.Parameters.Add(New SqlParameter("@sDate", SqlDbType.DateTime, 8, "DeliveryDate"))
-        cmdSQL1.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 10, "CustomerAttribName"))
+        cmdSQL1.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 12, "CustomerAttribName"))
 
         strSQL.Remove(0, strSQL.Length)
         strSQL.Append("SELECT AccountReceivableMaster.ReceiveDate, AccountReceivableMaster.CustomerID, Customer.CustomerAttribName, AccountReceivableMaster.TotalBalance FROM AccountReceivableMaster INNER JOIN Customer ON AccountReceivableMaster.CustomerID = Customer.CustomerID WHERE (AccountReceivableMaster.ReceiveDate <= @sDate) ")
@@ -357,7 +357,7 @@ Public Class ARReport
         cmdSQL2.Connection = cnKS
         cmdSQL2.Parameters.Clear()
         cmdSQL2.Parameters.Add(New SqlParameter("@sDate", SqlDbType.DateTime, 8, "ReceiveDate"))
-        cmdSQL2.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 10, "CustomerAttribName"))
+        cmdSQL2.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 12, "CustomerAttribName"))
 
         cnKS.ConnectionString = ConnectionString
 
@@ -474,7 +474,7 @@ Public Class ARReport
         cmdSQL.Parameters.Add(New SqlParameter("@sDate", SqlDbType.DateTime, 8, "DeliveryDate"))
         cmdSQL.Parameters.Add(New SqlParameter("@BegID", SqlDbType.VarChar, 10, "CustomerID"))
         cmdSQL.Parameters.Add(New SqlParameter("@EndID", SqlDbType.VarChar, 10, "CustomerID"))
-        cmdSQL.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 10, "CustomerAttribName"))
+        cmdSQL.Parameters.Add(New SqlParameter("@CustomerAttribName", SqlDbType.NVarChar, 12, "CustomerAttribName"))
         cnKS.ConnectionString = ConnectionString
 
         dtAR = New DataTable
@@ -592,7 +592,7 @@ Public Class ARReport
 
             cmd = New SqlCommand(strSQL.ToString, cn)
             cmd.Parameters.Add("@BegDate", SqlDbType.DateTime, 10)
-            cmd.Parameters.Add("@CustomerAttribName", SqlDbType.NVarChar, 10)
+            cmd.Parameters.Add("@CustomerAttribName", SqlDbType.NVarChar, 12)
             cmd.Parameters("@BegDate").Value = mstrBegDate
             cmd.Parameters("@CustomerAttribName").Value = "%" & mStrCustomerName & "%"
 
@@ -720,7 +720,7 @@ Public Class ARReport
 			.Parameters.Add("@EndID", SqlDbType.VarChar, 10)
             .Parameters.Add("@BegDate", SqlDbType.DateTime, 10)
             .Parameters.Add("@EndDate", SqlDbType.DateTime, 10)
-			.Parameters.Add("@CustomerAttribName", SqlDbType.NVarChar, 10)
+			.Parameters.Add("@CustomerAttribName", SqlDbType.NVarChar, 12)
 
 			.Parameters("@BegID").Value = mstrBegID
 			.Parameters("@EndID").Value = mstrEndID

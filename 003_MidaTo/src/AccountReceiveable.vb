@@ -236,7 +236,7 @@ Public Class AccountReceiveable
 
             .Parameters.Add("@BegDate", SqlDbType.DateTime, 10)
             .Parameters.Add("@EndDate", SqlDbType.DateTime, 10)
-            .Parameters.Add("@CustomerName", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@CustomerName", SqlDbType.NVarChar, 12)
 
             .Parameters.Add("@BankID", SqlDbType.VarChar, 8)
             .Parameters.Add("@BegCheckNo", SqlDbType.VarChar, 10)

@@ -129,7 +129,7 @@ Public Class Customer
             .Parameters.Add("@BegID", SqlDbType.VarChar, 8)
             .Parameters.Add("@EndID", SqlDbType.VarChar, 8)
             .Parameters.Add("@UnifyNo", SqlDbType.VarChar, 8)
-            .Parameters.Add("@CustomerAttribName", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@CustomerAttribName", SqlDbType.NVarChar, 12)
             .Parameters.Add("@ContactPhone1", SqlDbType.VarChar, 20)
             .Parameters.Add("@ContactPhone2", SqlDbType.VarChar, 20)
             .Parameters.Add("@CustomerAddress", SqlDbType.VarChar, 50)

@@ -33,8 +33,8 @@ Public Class DeliveryOrder
     Private mstrCustomerName As String = ""     '客戶名稱
     Private mstrBegInvNo As String = ""         '起始發票號碼
     Private mstrEndInvNo As String = ""         '結束發票號碼
-    Private mstrBegInvDate As String = "1911/1/1"      '起始發票日期
-    Private mstrEndInvDate As String = "9999/12/31"      '結束發票日期
+    Private mstrBegInvDate As String = ""      '起始發票日期
+    Private mstrEndInvDate As String = ""      '結束發票日期
 
     '=================== Add Property============
 
@@ -196,8 +196,8 @@ Public Class DeliveryOrder
 
     Private Function SetSQL() As String
         Dim strSQL As New System.Text.StringBuilder
-        ' The date setters never store an empty string, so the four date conditions are always
-        ' part of the filter; their defaults keep them from excluding any date.
+        ' The date setters never store an empty string, so the delivery-date conditions are always
+        ' part of the filter; the invoice-date ones apply once their range is set.
         If mstrBegDate <> "" Then
             ' Every clause starts with "And " and ends with a space, because the text follows the
             ' ID range condition and comes before "Order by".
@@ -247,7 +247,7 @@ Public Class DeliveryOrder
             .Parameters.Add("@DeliveryProperty", SqlDbType.VarChar, 1)       '單據性質
             .Parameters.Add("@BegID", SqlDbType.VarChar, 10)          '起始單別
             .Parameters.Add("@EndID", SqlDbType.VarChar, 10)          '結束單別
-            .Parameters.Add("@CustomerName", SqlDbType.NVarChar, 10)          '客戶名稱
+            .Parameters.Add("@CustomerName", SqlDbType.NVarChar, 12)          '客戶名稱
             .Parameters.Add("@BegInvNo", SqlDbType.VarChar, 10)          '起始發票編號
             .Parameters.Add("@EndInvNo", SqlDbType.VarChar, 10)          '結束發票編號
             .Parameters.Add("@BegInvDate", SqlDbType.DateTime, 10)  '起始日期
@@ -262,8 +262,8 @@ Public Class DeliveryOrder
             .Parameters("@CustomerName").Value = "%" & mstrCustomerName & "%"          '設定客戶名稱"%....%"
             .Parameters("@BegInvNo").Value = mstrBegInvNo          '設定起始發票編號
             .Parameters("@EndInvNo").Value = mstrEndInvNo          '設定結束發票編號
-            .Parameters("@BegInvDate").Value = mstrBegInvDate   '設定起始發票日期
-            .Parameters("@EndInvDate").Value = mstrEndInvDate '設定結束發票日期
+            .Parameters("@BegInvDate").Value = IIf(mstrBegInvDate = "", DBNull.Value, mstrBegInvDate)   '設定起始發票日期
+            .Parameters("@EndInvDate").Value = IIf(mstrEndInvDate = "", DBNull.Value, mstrEndInvDate) '設定結束發票日期
 
         End With
     End Sub

@@ -21,8 +21,8 @@ Public Class DeliveryReport
     Private mstrDeliveryProperty As String = ""
     Private mstrBegInv As String = ""
     Private mstrEndInv As String = ""
-    Private mstrBegInvDate As String = "1911/1/1"
-    Private mstrEndInvDate As String = "9999/12/31"
+    Private mstrBegInvDate As String = ""
+    Private mstrEndInvDate As String = ""
     Private mstrCustomerName As String = ""
     Private mstrNotes As String = ""
     Private mstrBegProductID As String = ""
@@ -62,7 +62,7 @@ Public Class DeliveryReport
         Set(ByVal BegDate As String)
             ' IIf evaluates both arguments, so the earliest delivery date is queried on every set,
             ' even when a valid date is passed. It is used only when the input is not a date.
-            mstrBegDate = IIf(IsDate(BegDate), BegDate, RunStoreProcedure("Min")).ToString
+            mstrBegDate = CStr(IIf(IsDate(BegDate), BegDate, RunStoreProcedure("Min")))
 
             ' If the lookup gives no date either, 1911/01/01 leaves the low end open.
             If Not IsDate(mstrBegDate) Then
@@ -82,7 +82,7 @@ Public Class DeliveryReport
             Return mstrEndDate
         End Get
         Set(ByVal EndDate As String)
-            mstrEndDate = IIf(IsDate(EndDate), EndDate, RunStoreProcedure("Max")).ToString
+            mstrEndDate = CStr(IIf(IsDate(EndDate), EndDate, RunStoreProcedure("Max")))
             If Not IsDate(mstrEndDate) Then
                 mstrEndDate = "9999/12/31"
             End If
@@ -238,9 +238,8 @@ Public Class DeliveryReport
                     If mstrBegInv <> "" Then sbSQL.Append("And DeliveryMaster.InvoiceNo>=@BegInv ")
                     If mstrEndInv <> "" Then sbSQL.Append("And DeliveryMaster.InvoiceNo<=@EndInv ")
 
-                    ' The invoice date defaults are not empty, so these conditions are appended
-                    ' even when the caller sets no invoice dates. Rows with a NULL InvoiceDate
-                    ' then fall out of this report.
+                    ' The invoice date conditions apply once the caller sets a range; rows with a
+                    ' NULL InvoiceDate then fall out of this report.
                     If mstrBegInvDate <> "" Then sbSQL.Append("And DeliveryMaster.InvoiceDate >=@BegInvDate ")
                     If mstrEndInvDate <> "" Then sbSQL.Append("And DeliveryMaster.InvoiceDate<=@EndInvDate ")
 
@@ -336,7 +335,7 @@ Public Class DeliveryReport
             .Parameters.Add("@BegID", SqlDbType.VarChar, 10)
             .Parameters.Add("@EndID", SqlDbType.VarChar, 10)
             .Parameters.Add("@DeliveryProperty", SqlDbType.VarChar, 1)
-            .Parameters.Add("@CustomerName", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@CustomerName", SqlDbType.NVarChar, 12)
             .Parameters.Add("@BegInv", SqlDbType.VarChar, 10)
             .Parameters.Add("@EndInv", SqlDbType.VarChar, 10)
             .Parameters.Add("@BegInvDate", SqlDbType.DateTime, 10)
@@ -355,8 +354,8 @@ Public Class DeliveryReport
             .Parameters.Item("@CustomerName").Value = "%" & mstrCustomerName & "%"
             .Parameters.Item("@BegInv").Value = mstrBegInv
             .Parameters.Item("@EndInv").Value = mstrEndInv
-            .Parameters.Item("@BegInvDate").Value = mstrBegInvDate
-            .Parameters.Item("@EndInvDate").Value = mstrEndInvDate
+            .Parameters.Item("@BegInvDate").Value = IIf(mstrBegInvDate = "", DBNull.Value, mstrBegInvDate)
+            .Parameters.Item("@EndInvDate").Value = IIf(mstrEndInvDate = "", DBNull.Value, mstrEndInvDate)
             .Parameters.Item("@BegProductID").Value = mstrBegProductID
             .Parameters.Item("@EndProductID").Value = mstrEndProductID
             ' Same contains-match for detail notes, used only by DL210.

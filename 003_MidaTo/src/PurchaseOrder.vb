@@ -30,8 +30,8 @@ Public Class PurchaseOrder
     Private mstrProperty As String = "" 'PurchaseProperty = @PurchaseProperty 
     Private mstrBegInv As String = "" 'PurchaseMaster.InvoiceNo >= @BegInvNo 
     Private mstrEndInv As String = "" 'PurchaseMaster.InvoiceNo <= @EndInvNo
-    Private mstrBegInvDate As String = "1911/1/1" 'Where  InvoiceDate>=@InvoiceDate
-    Private mstrEndInvDate As String = "9999/12/31" 'Where  InvoiceDate <= @InvoiceDate
+    Private mstrBegInvDate As String = "" 'Where  InvoiceDate>=@InvoiceDate
+    Private mstrEndInvDate As String = "" 'Where  InvoiceDate <= @InvoiceDate
 
     Private mstrSupplier As String = "" ' Supplier.SupplierAttribName = @Supplier
     Private mstrIsPurchase As Boolean = True ' true: PurchaseProperty < '4',false: PurchaseProperty ='4'
@@ -177,8 +177,8 @@ Public Class PurchaseOrder
     '設定查詢條件
     Private Function SetSQL() As String
         Dim strSQL As New System.Text.StringBuilder
-        ' The date setters always store a value, so the four date conditions are always present.
-        ' The invoice number conditions appear only for the bounds that were set.
+        ' The date setters always store a value, so the purchase-date conditions are always
+        ' present. The invoice conditions appear only for the bounds that were set.
         If mstrBegDate <> "" Then strSQL.Append("And PurchaseDate>=@BegPurchaseDate ")
         If mstrEndDate <> "" Then strSQL.Append("And PurchaseDate<=@EndPurchaseDate ")
         If mstrProperty <> "" Then strSQL.Append("And PurchaseProperty = @PurchaseProperty ")
@@ -211,7 +211,7 @@ Public Class PurchaseOrder
             .Parameters.Add("@EndInvNo", SqlDbType.VarChar, 10)
             .Parameters.Add("@BegInvDate", SqlDbType.DateTime, 10)
             .Parameters.Add("@EndInvDate", SqlDbType.DateTime, 10)
-            .Parameters.Add("@Supplier", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@Supplier", SqlDbType.NVarChar, 12)
             .Parameters("@BegPurchaseID").Value = mstrBegID
             .Parameters("@EndPurchaseID").Value = mstrEndID
             .Parameters("@BegPurchaseDate").Value = mstrBegDate
@@ -219,8 +219,8 @@ Public Class PurchaseOrder
             .Parameters("@PurchaseProperty").Value = mstrProperty
             .Parameters("@BegInvNo").Value = mstrBegInv
             .Parameters("@EndInvNo").Value = mstrEndInv
-            .Parameters("@BegInvDate").Value = mstrBegInvDate
-            .Parameters("@EndInvDate").Value = mstrEndInvDate
+            .Parameters("@BegInvDate").Value = IIf(mstrBegInvDate = "", DBNull.Value, mstrBegInvDate)
+            .Parameters("@EndInvDate").Value = IIf(mstrEndInvDate = "", DBNull.Value, mstrEndInvDate)
             .Parameters("@Supplier").Value = mstrSupplier
         End With
     End Sub

@@ -27,8 +27,8 @@ Public Class PurchaseReport
     Private mstrProperty As String = ""
     Private mstrBegInv As String = ""
     Private mstrEndInv As String = ""
-    Private mstrBegInvDate As String = "1911/1/1"
-    Private mstrEndInvDate As String = "9999/12/31"
+    Private mstrBegInvDate As String = ""
+    Private mstrEndInvDate As String = ""
     Private mstrSupplier As String = ""
     Private mstrBegProductID As String = ""
     Private mstrEndProductID As String = ""
@@ -263,9 +263,8 @@ Public Class PurchaseReport
                     If mstrEndInv <> "" Then
                         strCommand.Append("And PurchaseMaster.InvoiceNo  <= @EndInvNo ")
                     End If
-                    ' The invoice-date fields likewise always hold a date, so this filter always
-                    ' applies, and rows with a NULL InvoiceDate never match. The invoice-number
-                    ' filters above apply only once set.
+                    ' The invoice-date filters likewise apply only once set, and rows with a NULL
+                    ' InvoiceDate never match them.
                     If mstrBegInvDate <> "" Then
                         strCommand.Append("And InvoiceDate  >= @BegInvDate ")
                     End If
@@ -396,7 +395,7 @@ Public Class PurchaseReport
             .Parameters.Add("@EndInvNo", SqlDbType.VarChar, 10)
             .Parameters.Add("@BegInvDate", SqlDbType.DateTime, 10)
             .Parameters.Add("@EndInvDate", SqlDbType.DateTime, 10)
-            .Parameters.Add("@Supplier", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@Supplier", SqlDbType.NVarChar, 12)
             .Parameters.Add("@BegProductID", SqlDbType.VarChar, 20)
             .Parameters.Add("@EndProductID", SqlDbType.VarChar, 20)
 
@@ -407,8 +406,8 @@ Public Class PurchaseReport
             .Parameters("@PurchaseProperty").Value = mstrProperty
             .Parameters("@BegInvNo").Value = mstrBegInv
             .Parameters("@EndInvNo").Value = mstrEndInv
-            .Parameters("@BegInvDate").Value = mstrBegInvDate
-            .Parameters("@EndInvDate").Value = mstrEndInvDate
+            .Parameters("@BegInvDate").Value = IIf(mstrBegInvDate = "", DBNull.Value, mstrBegInvDate)
+            .Parameters("@EndInvDate").Value = IIf(mstrEndInvDate = "", DBNull.Value, mstrEndInvDate)
             ' The trailing "%" turns the value into a prefix pattern. With Supplier unset the
             ' pattern is "%", but the filter is not added then anyway.
             .Parameters("@Supplier").Value = mstrSupplier & "%"

@@ -121,7 +121,7 @@ Public Class Supplier
             .Parameters.Add("@BegID", SqlDbType.VarChar, 8)
             .Parameters.Add("@EndID", SqlDbType.VarChar, 8)
             .Parameters.Add("@UnifyNo", SqlDbType.VarChar, 8)
-            .Parameters.Add("@SupplierAttribName", SqlDbType.NVarChar, 10)
+            .Parameters.Add("@SupplierAttribName", SqlDbType.NVarChar, 12)
             .Parameters.Add("@ContactPhone1", SqlDbType.VarChar, 20)
             .Parameters.Add("@ContactPhone2", SqlDbType.VarChar, 20)
             .Parameters.Add("@CompanyAddress", SqlDbType.VarChar, 50)
