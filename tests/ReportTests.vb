@@ -123,6 +123,7 @@ Public Class ReportTests
         Assert.Equal(4D, CDec(dl.CreateDataSet("DL220").Tables("DL220").Rows(0)("SAQty")))
         Assert.Equal(100D, CDec(dl.CreateDataSet("DL230").Tables("DL230").Rows(0)("SalesAmount")))
         Assert.Equal(1, dl.CreateDataSet("DL240").Tables("DeliveryMaster").Rows.Count)
+        Assert.ThrowsAny(Of Exception)(Function() dl.CreateDataSet("DL999"))
         ' A name filter of nine characters still matches within the ten-character name.
         Db.Exec("UPDATE Customer SET CustomerAttribName = '甲乙丙丁戊己庚辛壬癸'")
         Dim name As String = "甲乙丙丁戊己庚辛壬"

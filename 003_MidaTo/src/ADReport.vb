@@ -123,6 +123,7 @@ Public Class ADReport
 
         Catch ex As SqlClient.SqlException
             Dim strTmp As String = ex.Message
+            Throw
         End Try
         Return ds
 

@@ -108,8 +108,7 @@ Public Class APReport
 
     ''' <summary>
     ''' Builds one report table, named by strReportName, from the filters set through the
-    ''' properties. Unknown report names and any exception are swallowed, so callers get an empty or
-    ''' partly filled DataSet rather than an error.
+    ''' properties. An unknown report name or a failed query reaches the caller as an exception.
     ''' </summary>
     Public Function CreateDataSet(ByVal strReportName As String) As DataSet
         Dim ds As New DataSet
@@ -163,6 +162,7 @@ Public Class APReport
             AddSelectCommand_parm(sdaPA.SelectCommand)
             sdaPA.Fill(ds, strT)
         Catch ex As Exception
+            Throw
         End Try
         Return ds
 

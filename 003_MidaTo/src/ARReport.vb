@@ -311,7 +311,7 @@ Public Class ARReport
             AddSelectCommand_parm(sdaAR.SelectCommand)
             sdaAR.Fill(ds, strTableName)
         Catch ex As Exception
-
+            Throw
         End Try
         Return ds
     End Function
@@ -628,7 +628,7 @@ Public Class ARReport
             End While
             drReader.Close()
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return ds
@@ -701,7 +701,7 @@ Public Class ARReport
             End With
             sdaAR.Fill(ds, "AR290")
         Catch ex As Exception
-
+            Throw
         End Try
         Return ds
     End Function

@@ -169,6 +169,7 @@ Public Class AccountReceiveable
             myDataSet.Relations.Add(DataRelation)
             sdaReceivableDetail.Fill(myDataSet, "AccountReceivableMaster.AccountReceive")
         Catch ex As Exception
+            SetErrorMsg(ex.Message)
         End Try
 
         ' Runs after both adapters exist, because it assigns insert, update and delete commands to
@@ -275,8 +276,8 @@ Public Class AccountReceiveable
       ' ----------------------------------------------------------
 
     Private Sub SetSqlcommand()
-        ' One connection is opened here and shared by all six write commands. This method does not
-        ' close it, so it is still open when the adapters run Update.
+        ' One connection is shared by all six write commands. It is closed here again; the
+        ' adapters' Update opens it for each call.
         Dim cmd As SqlCommand
         Dim strSQL As StringBuilder = New StringBuilder
         Dim Conn As SqlConnection
@@ -381,6 +382,7 @@ Public Class AccountReceiveable
         cmd.Parameters.Add("@oldReceiveID", SqlDbType.VarChar, 10, "ReceiveID").SourceVersion = DataRowVersion.Original
         cmd.Parameters.Add("@oldDeliveryID", SqlDbType.VarChar, 10, "DeliveryID").SourceVersion = DataRowVersion.Original
         sdaReceivableDetail.UpdateCommand = cmd
+        Conn.Close()
     End Sub
       ' ----------------------------------------------------------
       ' Sub to Add Parameters for Master Table SqlCommand

@@ -292,6 +292,7 @@ Public Class BAReport
             sdaBA.Fill(dsBA, strTableName)
         Catch ex As SqlException
             Dim eMessage As String = ex.Message
+            Throw
         End Try
 
         Return dsBA

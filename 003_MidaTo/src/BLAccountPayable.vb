@@ -148,9 +148,10 @@ Public Class AccountPayable
             sdaPayableDetail.Fill(inDS, "AccountPayableMaster.AccountPayable")
 
         Catch SqlEx As Exception
-            ' Any failure here is caught; the method still goes on to build the update
-            ' commands and returns whatever was filled.
+            ' Any failure here is recorded for GetMessage; the method still goes on to build the
+            ' update commands and returns whatever was filled.
             Dim strErrmsg As String = SqlEx.Message
+            SetErrorMsg(strErrmsg)
         End Try
 
         ' This must run after both adapters exist, since it attaches commands to them.

@@ -140,7 +140,7 @@ Public Class CSReport
     ''' <summary>
     ''' Each report name runs one procedure and fills its own table: CostData, CostLedger,
     ''' sp_CostProfit or CostCalProfit. An unknown name returns an empty DataSet, and errors inside
-    ''' the Try are discarded.
+    ''' the Try reach the caller.
     ''' </summary>
     Public Function CreateDataset(ByVal strReportName As String) As DataSet
 
@@ -219,6 +219,8 @@ Public Class CSReport
             cnConnect.Close()
 
         Catch ex As Exception
+            cnConnect.Close()
+            Throw
         End Try
 
         Return ds

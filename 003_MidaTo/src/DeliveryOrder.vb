@@ -185,7 +185,9 @@ Public Class DeliveryOrder
 
             sdaDeliveryDetail.Fill(myDS, "DeliveryMaster.DeliveryOrder")
         Catch ex As SqlException
+            SetErrorMsg(ex.Message, ex.Number)
         Catch e As Exception
+            SetErrorMsg(e.Message)
         End Try
         ' The write commands are built only after both selects. UpdateDataSet calls CreateDataSet
         ' when the adapters are missing, and that call also runs the selects with the current

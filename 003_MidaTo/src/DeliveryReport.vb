@@ -176,7 +176,7 @@ Public Class DeliveryReport
     ''' <summary>
     ''' Builds and fills one table for strReportName, named by strSQLTableName, which is the name
     ''' the caller finds in the result. An unknown report name leaves the SQL empty, so the fill
-    ''' fails, the error is discarded, and an empty DataSet comes back.
+    ''' fails and the error reaches the caller.
     ''' </summary>
     Public Function CreateDataSet(ByVal strReportName As String) As DataSet
         ' 生成送貨單基本資料Dataset
@@ -320,6 +320,7 @@ Public Class DeliveryReport
         End Try
 
         cnnConnection.Close()
+        If Not ErrorContents Is Nothing Then Throw ErrorContents
         Return dtsResult
 
     End Function

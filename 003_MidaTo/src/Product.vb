@@ -256,13 +256,13 @@ Public Class Product
 
         Try
             intUpdate = cmdUpdate.ExecuteNonQuery
-            ' True only if at least one row was affected. Exceptions are caught here, leaving
-            ' False.
+            ' True only if at least one row was affected. An exception leaves False, with its
+            ' message for GetMessage.
             If intUpdate >= 1 Then
                 blnTmp = True
             End If
         Catch objException As Exception
-            Diagnostics.Debugger.Break()
+            SetErrorMsg(objException.Message)
         End Try
 
         sqlConn.Close()

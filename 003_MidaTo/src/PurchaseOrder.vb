@@ -413,10 +413,11 @@ Public Class PurchaseOrder
             .CommandType = CommandType.StoredProcedure '宣告Command為儲存程序型態
             '建立查詢條件參數
             .Parameters.Add("@PurchaseID", PurchaseID)
-            ' A failed fill is swallowed, and the caller gets an empty DataSet.
+            ' A failed fill is recorded for GetMessage, and the caller gets an empty DataSet.
             Try
                 da.Fill(ds) '填入Dataset
             Catch ex As Exception
+                SetErrorMsg(ex.Message)
             End Try
         End With
         conn.Close() '關閉

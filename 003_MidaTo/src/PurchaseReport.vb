@@ -375,9 +375,8 @@ Public Class PurchaseReport
             AddSelectCommand_parm(sdaPurchaseReport.SelectCommand)
             sdaPurchaseReport.Fill(dsPurchaseReport, strTable)
         Catch importantError As SqlException
-            ' The SqlException is caught and not rethrown, so the caller gets a DataSet without
-            ' the expected table.
             Dim strError As String = importantError.Message
+            Throw
         End Try
 
         Return dsPurchaseReport

@@ -124,9 +124,8 @@ Public Class SYReport
             End Select
             sdaSY.Fill(inDS, strTable)
         Catch SqlEx As SqlException
-            ' A SQL error is swallowed and an empty DataSet is returned; other exceptions are
-            ' not caught here.
             Dim strErrmsg As String = SqlEx.Message
+            Throw
         End Try
         Return inDS
     End Function
