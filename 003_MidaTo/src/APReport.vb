@@ -330,7 +330,7 @@ Public Class APReport
         strSQL += "GROUP  BY PurchaseMaster.SupplierID,SupplierAttribName"
         cmdSQLCommand = New SqlClient.SqlCommand(strSQL, cnSQL)
         cmdSQLCommand.Parameters.Add("@BegDate", SqlDbType.DateTime, 10)
-        cmdSQLCommand.Parameters.Add("@SupplierName", SqlDbType.NVarChar, 12)
+        cmdSQLCommand.Parameters.Add("@SupplierName", SqlDbType.NVarChar, 10)
         cmdSQLCommand.Parameters("@BegDate").Value = mstrBegDate
         cmdSQLCommand.Parameters("@SupplierName").Value = mstrSupplier
         dr = cmdSQLCommand.ExecuteReader(CommandBehavior.CloseConnection)

@@ -211,7 +211,7 @@ Public Class PurchaseOrder
             .Parameters.Add("@EndInvNo", SqlDbType.VarChar, 10)
             .Parameters.Add("@BegInvDate", SqlDbType.DateTime, 10)
             .Parameters.Add("@EndInvDate", SqlDbType.DateTime, 10)
-            .Parameters.Add("@Supplier", SqlDbType.NVarChar, 12)
+            .Parameters.Add("@Supplier", SqlDbType.NVarChar, 10)
             .Parameters("@BegPurchaseID").Value = mstrBegID
             .Parameters("@EndPurchaseID").Value = mstrEndID
             .Parameters("@BegPurchaseDate").Value = mstrBegDate
