@@ -89,6 +89,17 @@ Public Class ReportTests
         Assert.Equal(1, New BAReport().CreateDataSet("BA210").Tables("SalesMan").Rows.Count)
         Assert.Equal(1, New BAReport With {.UnifyNo = "87654321"}.CreateDataSet("BA230").Tables("Supplier").Rows.Count)
         Assert.Equal(1, New BAReport().CreateDataSet("BA250").Tables("Bank").Rows.Count)
+        ' A server that cannot be reached is an error, not an empty list.
+        Dim config As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(config, "<configuration><appSettings><add key=""ConnectSQLString"" value=""server=127.0.0.1,1;uid=sa;Connect Timeout=2"" /></appSettings></configuration>")
+        Dim unreachable As AppDomain = AppDomain.CreateDomain("unreachable", Nothing, New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = config})
+        Assert.Throws(Of SqlClient.SqlException)(Sub() unreachable.DoCallBack(AddressOf BankListFromTheSetServer))
+        AppDomain.Unload(unreachable)
+        IO.File.Delete(config)
+    End Sub
+
+    Private Shared Sub BankListFromTheSetServer()
+        Call New BAReport().CreateDataSet("BA250")
     End Sub
 
     <Fact>
