@@ -27,14 +27,14 @@ Public Class FormBase
         Dim strLang As String = InputLanguage.CurrentInputLanguage.LayoutName
         strLang = strLang.Remove(0, strLang.LastIndexOf("-") + 1)
 
-        Dim mdiChild, panelTopChid As Control
+        Dim mdiChild, panelTopChild As Control
         ' The panel and label are found by name; if either is absent nothing changes.
         For Each mdiChild In Me.MdiParent.Controls
             If TypeOf mdiChild Is Panel AndAlso CType(mdiChild, Panel).Name = "PanelTop" Then
                 Dim panelTop As Panel = CType(mdiChild, Panel)
-                For Each panelTopChid In panelTop.Controls
-                    If TypeOf panelTopChid Is Label AndAlso CType(panelTopChid, Label).Name = "lbLanguage" Then
-                        CType(panelTopChid, Label).Text = "輸入法：" & strLang
+                For Each panelTopChild In panelTop.Controls
+                    If TypeOf panelTopChild Is Label AndAlso CType(panelTopChild, Label).Name = "lbLanguage" Then
+                        CType(panelTopChild, Label).Text = "輸入法：" & strLang
                     End If
                 Next
             End If
@@ -94,7 +94,7 @@ Public Class FormBase
         End If
     End Sub
 
-    Private Sub FormBasevb_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormBase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         InitControl()
     End Sub
 

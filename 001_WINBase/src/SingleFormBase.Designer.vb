@@ -10,7 +10,7 @@ Partial Public Class SingleFormBase
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Private WithEvents bnLookup As MyXPButton.MyXPButton
     Private WithEvents bnPrint As MyXPButton.MyXPButton
-    Friend WithEvents StatusBarPanelStstus As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents StatusBarPanelStatus As System.Windows.Forms.StatusBarPanel
     Private WithEvents bnPrior As MyXPButton.MyXPButton
     Private WithEvents Timer1 As System.Windows.Forms.Timer
     Private WithEvents bnCancel As MyXPButton.MyXPButton
@@ -63,7 +63,7 @@ Partial Public Class SingleFormBase
         Me.bnUpdate = New MyXPButton.MyXPButton()
         Me.bnPrint = New MyXPButton.MyXPButton()
         Me.StatusBar1 = New System.Windows.Forms.StatusBar()
-        Me.StatusBarPanelStstus = New System.Windows.Forms.StatusBarPanel()
+        Me.StatusBarPanelStatus = New System.Windows.Forms.StatusBarPanel()
         Me.StatusBarPanel2 = New System.Windows.Forms.StatusBarPanel()
         Me.StatusBarPanelPosition = New System.Windows.Forms.StatusBarPanel()
         Me.StatusBarPanel4 = New System.Windows.Forms.StatusBarPanel()
@@ -79,7 +79,7 @@ Partial Public Class SingleFormBase
         Me.mUpdate = New System.Windows.Forms.MenuItem()
         Me.mPrint = New System.Windows.Forms.MenuItem()
         Me.PanelBar.SuspendLayout()
-        CType(Me.StatusBarPanelStstus, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.StatusBarPanelStatus, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.StatusBarPanel2, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.StatusBarPanelPosition, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.StatusBarPanel4, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -302,17 +302,17 @@ Partial Public Class SingleFormBase
         '
         Me.StatusBar1.Location = New System.Drawing.Point(0, 321)
         Me.StatusBar1.Name = "StatusBar1"
-        Me.StatusBar1.Panels.AddRange(New System.Windows.Forms.StatusBarPanel() {Me.StatusBarPanelStstus, Me.StatusBarPanel2, Me.StatusBarPanelPosition, Me.StatusBarPanel4, Me.StatusBarPanelTotalRow})
+        Me.StatusBar1.Panels.AddRange(New System.Windows.Forms.StatusBarPanel() {Me.StatusBarPanelStatus, Me.StatusBarPanel2, Me.StatusBarPanelPosition, Me.StatusBarPanel4, Me.StatusBarPanelTotalRow})
         Me.StatusBar1.ShowPanels = True
         Me.StatusBar1.Size = New System.Drawing.Size(610, 22)
         Me.StatusBar1.TabIndex = 13
         Me.StatusBar1.Text = "Ready"
         '
-        'StatusBarPanelStstus
+        'StatusBarPanelStatus
         '
-        Me.StatusBarPanelStstus.AutoSize = System.Windows.Forms.StatusBarPanelAutoSize.Spring
-        Me.StatusBarPanelStstus.Text = "Ready"
-        Me.StatusBarPanelStstus.Width = 394
+        Me.StatusBarPanelStatus.AutoSize = System.Windows.Forms.StatusBarPanelAutoSize.Spring
+        Me.StatusBarPanelStatus.Text = "Ready"
+        Me.StatusBarPanelStatus.Width = 394
         '
         'StatusBarPanel2
         '
@@ -396,7 +396,7 @@ Partial Public Class SingleFormBase
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "SingleFormBase"
         Me.PanelBar.ResumeLayout(False)
-        CType(Me.StatusBarPanelStstus, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.StatusBarPanelStatus, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.StatusBarPanel2, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.StatusBarPanelPosition, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.StatusBarPanel4, System.ComponentModel.ISupportInitialize).EndInit()

@@ -233,7 +233,7 @@ Public Class SingleFormBase
 
     End Sub
 
-    Private Sub fmSingle_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub SingleFormBase_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
     End Sub
 
     '當按下搜尋按鈕時
@@ -524,15 +524,15 @@ Public Class SingleFormBase
         RunPrintReport()
     End Sub
 
-#Region "Help Mehtod For SetStatusBarText"
+#Region "Help Method For SetStatusBarText"
     ' 設定狀態列顯示
     Private Sub SetStatusBarText()
         SetStatusBarText(Nothing)
     End Sub
-    Private Sub SetStatusBarText(ByVal Ststus As String)
-        If Ststus Is Nothing Then Ststus = "Ready"
+    Private Sub SetStatusBarText(ByVal status As String)
+        If status Is Nothing Then status = "Ready"
 
-        Me.StatusBarPanelStstus.Text = Ststus
+        Me.StatusBarPanelStatus.Text = status
         ' BMaster is Nothing until InitDataAccessObject runs. The position panels then keep their
         ' old text.
         If BMaster Is Nothing Then Exit Sub
@@ -562,8 +562,7 @@ Public Class SingleFormBase
     End Sub
 
     ' 設定DataGrid 欄位狀態
-    Protected Sub SetControlEnabled(ByRef sender As System.Windows.Forms.DataGrid)
-        Dim grid As System.Windows.Forms.DataGrid = sender
+    Protected Sub SetControlEnabled(ByRef grid As System.Windows.Forms.DataGrid)
         ' While a new master record is being entered, the grid is locked. ChangeActionMode
         ' switches to AddingDetail to open it.
         If actionMode = FormActionMode.Adding Then
@@ -601,7 +600,7 @@ Public Class SingleFormBase
     '取得不同物件時  , 設定DataGrid header font color 時, 指定不同顏色
     Private Sub SetGridHeaderForeColor(ByRef grid As DataGrid)
         ' Called after Enabled is set, so the header colour follows the final state.
-        Dim color As Color = CType(IIf(grid.Enabled, SystemColors.ControlText, Color.DimGray), Color)
+        Dim color As Color = If(grid.Enabled, SystemColors.ControlText, Color.DimGray)
         Dim style As DataGridTableStyle
         For Each style In grid.TableStyles
             style.HeaderForeColor = color

@@ -37,7 +37,7 @@ Public Class frmDbPassword
 		End Get
 	End Property
 
-	Private Sub butlogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butOK.Click
+	Private Sub butOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butOK.Click
 		' With encryption off, OK returns without setting Password, so it stays Nothing.
 		If Me.CheckBox1.Checked Then
 			If Me.txtPwd1.Text.Length = 0 Then

@@ -13,7 +13,7 @@ Partial Class ucStatusBar
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents StatusBar1 As System.Windows.Forms.StatusBar
-    Friend WithEvents StatusBarPanelStstus As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents StatusBarPanelStatus As System.Windows.Forms.StatusBarPanel
     Friend WithEvents StatusBarPanel2 As System.Windows.Forms.StatusBarPanel
     Friend WithEvents StatusBarPanelPosition As System.Windows.Forms.StatusBarPanel
     Friend WithEvents StatusBarPanel4 As System.Windows.Forms.StatusBarPanel
@@ -25,12 +25,12 @@ Partial Class ucStatusBar
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.StatusBar1 = New System.Windows.Forms.StatusBar
-        Me.StatusBarPanelStstus = New System.Windows.Forms.StatusBarPanel
+        Me.StatusBarPanelStatus = New System.Windows.Forms.StatusBarPanel
         Me.StatusBarPanel2 = New System.Windows.Forms.StatusBarPanel
         Me.StatusBarPanelPosition = New System.Windows.Forms.StatusBarPanel
         Me.StatusBarPanel4 = New System.Windows.Forms.StatusBarPanel
         Me.StatusBarPanelTotalRow = New System.Windows.Forms.StatusBarPanel
-        CType(Me.StatusBarPanelStstus, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.StatusBarPanelStatus, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.StatusBarPanel2, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.StatusBarPanelPosition, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.StatusBarPanel4, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -41,17 +41,17 @@ Partial Class ucStatusBar
         '
         Me.StatusBar1.Location = New System.Drawing.Point(0, 0)
         Me.StatusBar1.Name = "StatusBar1"
-        Me.StatusBar1.Panels.AddRange(New System.Windows.Forms.StatusBarPanel() {Me.StatusBarPanelStstus, Me.StatusBarPanel2, Me.StatusBarPanelPosition, Me.StatusBarPanel4, Me.StatusBarPanelTotalRow})
+        Me.StatusBar1.Panels.AddRange(New System.Windows.Forms.StatusBarPanel() {Me.StatusBarPanelStatus, Me.StatusBarPanel2, Me.StatusBarPanelPosition, Me.StatusBarPanel4, Me.StatusBarPanelTotalRow})
         Me.StatusBar1.ShowPanels = True
         Me.StatusBar1.Size = New System.Drawing.Size(504, 22)
         Me.StatusBar1.TabIndex = 14
         Me.StatusBar1.Text = "Ready"
         '
-        'StatusBarPanelStstus
+        'StatusBarPanelStatus
         '
-        Me.StatusBarPanelStstus.AutoSize = System.Windows.Forms.StatusBarPanelAutoSize.Spring
-        Me.StatusBarPanelStstus.Text = "Ready"
-        Me.StatusBarPanelStstus.Width = 288
+        Me.StatusBarPanelStatus.AutoSize = System.Windows.Forms.StatusBarPanelAutoSize.Spring
+        Me.StatusBarPanelStatus.Text = "Ready"
+        Me.StatusBarPanelStatus.Width = 288
         '
         'StatusBarPanel2
         '
@@ -81,7 +81,7 @@ Partial Class ucStatusBar
         Me.Controls.Add(Me.StatusBar1)
         Me.Name = "ucStatusBar"
         Me.Size = New System.Drawing.Size(504, 22)
-        CType(Me.StatusBarPanelStstus, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.StatusBarPanelStatus, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.StatusBarPanel2, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.StatusBarPanelPosition, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.StatusBarPanel4, System.ComponentModel.ISupportInitialize).EndInit()
