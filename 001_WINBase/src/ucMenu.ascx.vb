@@ -19,9 +19,7 @@ Partial Public Class ucMenu
     ''' follow the Controls.Add order in InitializeComponent, where 0 is bnLookup.
     ''' </summary>
     Public Sub HideMenuItem(ByVal type As ButtonType)
-        Dim x As Control
-        x = PanelBar.Controls(CShort(type))
-        x.Visible = False
+        PanelBar.Controls(type).Visible = False
     End Sub
 
     ''' <summary>
@@ -37,7 +35,7 @@ Partial Public Class ucMenu
                 ' Each visible button takes the next 48-pixel slot from x = 8; the third visible
                 ' one lands at 2 * 48 + 8 = 104.
                 ctl.Left = (cnt * 48) + 8
-                ctl.Tag = CType(CShort(ctl.TabIndex), WINBase.ButtonType)
+                ctl.Tag = CType(ctl.TabIndex, ButtonType)
                 cnt = cnt + 1
             End If
         Next

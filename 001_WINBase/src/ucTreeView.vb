@@ -25,7 +25,7 @@ Partial Public Class ucTreeView
         InitializeComponent()
 
         '在 InitializeComponent() 调用之后添加任何初始化
-        ExpandHeight = COLLHEIGHT + newNode.Length * TreeView1.ItemHeight * 1 + 10
+        ExpandHeight = COLLHEIGHT + newNode.Length * TreeView1.ItemHeight + 10
         Me.Dock = DockStyle.Top
         ' Starts collapsed, so the first header click expands it.
         IsShowTreeView = False
@@ -34,7 +34,7 @@ Partial Public Class ucTreeView
         SetTreeNode(newNode)
     End Sub
 
-    Private _isShowTreeView As Object = True '是否顯示TREEVIEW
+    Private _isShowTreeView As Boolean = True '是否顯示TREEVIEW
     Private _itemText As String '面板标题文字
     Private _itemFontSize As Integer = 9 '字体大小
 
@@ -105,7 +105,7 @@ Partial Public Class ucTreeView
         '顯示輔面板
         _isShowTreeView = Not _isShowTreeView
         TreeView1.Visible = _isShowTreeView
-        If CBool(_isShowTreeView) Then
+        If _isShowTreeView Then
             Me.Height = _expandHeight
             ' PictureBoxT and PictureBoxF sit at y=40 inside the 30-high Panel1, so they are
             ' clipped and only hold the two icons copied here.
@@ -115,13 +115,13 @@ Partial Public Class ucTreeView
             PictureBox2.BackgroundImage = PictureBoxT.BackgroundImage
         End If
     End Sub
-    Public Sub DrawBgColor(ByVal isHeightLight As Boolean)
+    Public Sub DrawBgColor(ByVal isHighlight As Boolean)
         '設置背景色
         Dim PenWidth As Integer = 28
         Dim Pen1 As Pen
         Dim LineS As New Point(0, CInt(PenWidth / 2 + 1))
         Dim LineE As New Point(Me.Width, CInt(PenWidth / 2 + 1))
-        If Not isHeightLight Then
+        If Not isHighlight Then
             Dim Color1 As Color = Color.FromArgb(210, 212, 213)
             Dim Color2 As Color = Color.FromArgb(244, 241, 240)
             Using LB1 As New LinearGradientBrush(LineS, LineE, Color1, Color2)
@@ -138,16 +138,15 @@ Partial Public Class ucTreeView
             g.DrawLine(Pen1, LineS, LineE)
         End Using
         Pen1.Dispose()
-        ' The title is always drawn in the normal colour, whatever isHeightLight is.
-        GrawString(False)
+        ' The title is always drawn in the normal colour, whatever isHighlight is.
+        DrawString(False)
     End Sub
-    Private Sub GrawString(ByVal isHeightLight As Boolean)
+    Private Sub DrawString(ByVal isHighlight As Boolean)
         '設置文字標題
         Dim FontSize As Integer = 22
-        Dim Font1 As New Font("Microsoft Sans Serif", CType(ItemFontSize, Single), FontStyle.Regular, GraphicsUnit.Point)
-        Dim SF1 As New StringFormat
+        Dim Font1 As New Font("Microsoft Sans Serif", ItemFontSize, FontStyle.Regular, GraphicsUnit.Point)
         Dim textColor As Color
-        If Not isHeightLight Then
+        If Not isHighlight Then
             textColor = Color.FromArgb(0, 0, 0)
         Else
             textColor = Color.FromArgb(202, 202, 203)
@@ -158,10 +157,9 @@ Partial Public Class ucTreeView
             g.DrawString(_itemText, Font1, textBrush, 28, (FontSize - ItemFontSize) / 2)
         End Using
         Font1.Dispose()
-        SF1.Dispose()
     End Sub
     Private Sub ucTreeView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If Not CBool(_isShowTreeView) Then
+        If Not _isShowTreeView Then
             Me.Height = COLLHEIGHT
         Else
             Me.Height = _expandHeight
