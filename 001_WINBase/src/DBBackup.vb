@@ -125,7 +125,7 @@ Public Class DBBackup
 
             reader = cmd.ExecuteReader()
             While reader.Read()
-                If reader.GetString("0") = strDataBase Then
+                If reader.GetString(0) = strDataBase Then
                     result = True
                     Exit While
                 End If
@@ -207,7 +207,7 @@ Public Class DBBackup
             file1 = FileNameHDB
         End If
 
-        Dim cmd As Object
+        Dim cmd As String
         cmd = "BACKUP DATABASE @dataBase TO DISK = @file "
 
         Dim conn As SqlConnection
@@ -291,7 +291,7 @@ Public Class DBBackup
 
 
 
-        Dim cmd As Object
+        Dim cmd As String
         cmd = "RESTORE DATABASE @dataBase FROM  DISK = @file " & _
                 "WITH REPLACE "
         Dim conn As SqlConnection
@@ -337,7 +337,7 @@ Public Class DBBackup
 
 
     Public Function SetMadaData(ByVal dataBase As String, ByVal filePath As String) As Boolean
-        Dim cmd As Object, count As Int32
+        Dim cmd As String, count As Int32
         Dim connStr As String
         connStr = GetConnectionString(dataBase)
 
@@ -450,7 +450,7 @@ Public Class DBBackup
         Dim oneByte As Byte
         For i As Integer = 0 To 49
             oneByte = br.ReadByte()
-            passwordbuffer(i) += oneByte
+            passwordbuffer(i) = oneByte
         Next
         Dim txtPassword As String
         txtPassword = System.Text.Encoding.Default.GetString(passwordbuffer)
@@ -486,7 +486,6 @@ Public Class DBBackup
         Dim bSuccess As Boolean = False
         sm = New MidaTo.SalesMan
         Do
-            ds = New DataSet
             TimeOutCount = TimeOutCount + 1
             Try
                 ds = sm.CreateDataSet()

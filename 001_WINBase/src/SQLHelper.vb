@@ -188,7 +188,7 @@ Public Class SQLHelper
 
         Dim strSql = "RESTORE DATABASE [jalroNexEBS] FROM  DISK =@file " & _
                      "WITH REPLACE "
-        strSql = strSql.ToString.Replace("jalroNexEBS", Replace(dataBase, "]", "]]"))
+        strSql = strSql.Replace("jalroNexEBS", Replace(dataBase, "]", "]]"))
 
         Dim conn As New System.Data.SqlClient.SqlConnection(strConnection)
         Dim cmdSql As New System.Data.SqlClient.SqlCommand(strSql, conn)
@@ -212,15 +212,11 @@ Public Class SQLHelper
     ''' </summary>
     Private Function GetDeploymentServerUrl(ByVal path As String) As String
         Dim iPos As Integer
-        Dim DomainName As String
         Dim DirectoryName As String
-        Dim rootFolder As String
         iPos = path.LastIndexOf("\")
-        DomainName = path.Substring(iPos + 1) 'will be either "debug" or "release", or assembly name
         path = path.Substring(0, iPos)
         iPos = path.LastIndexOf("\")
         DirectoryName = path.Substring(iPos + 1) 'directory 2 above e.g. for typical configuration will be the name of your VS project
-        rootFolder = "http://localhost"
         Return DirectoryName
     End Function
 
