@@ -25,19 +25,17 @@ Public Class clsProduct
     End Property
     Friend Overrides Function ClearData() As Boolean
 
-        ' Me. is needed because this local SqlConnection is also named ConnectionString.
-        Dim ConnectionString As SqlConnection = New SqlConnection(Me.ConnectionString)
+        Dim conn As SqlConnection = New SqlConnection(Me.ConnectionString)
         Dim intRowAffect As Integer = 0
         Dim strSQL As New StringBuilder
-        intRowAffect = 0
         strSQL.Append("DELETE FROM Product ")
         strSQL.Append("WHERE ProductID >=@BegID AND ProductID<=@EndID ")
-        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, ConnectionString)
+        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, conn)
         commandQuery.Parameters.Add("@BegID", _BegID)
         commandQuery.Parameters.Add("@EndID", _EndID)
 
         Try
-            ConnectionString.Open()
+            conn.Open()
             intRowAffect = commandQuery.ExecuteNonQuery()
             MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ClearData = True
@@ -47,7 +45,7 @@ Public Class clsProduct
             ' referenced by other documents.
             MessageBox.Show("清除失敗!!" & vbCrLf & "因為在其它的單據資料檔裡,有商品的記錄,以致無法清除;請先清除其它單據資料,如:進貨單、銷貨單等。", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
-        ConnectionString.Close()
+        conn.Close()
 
     End Function
 End Class

@@ -15,16 +15,14 @@ Public Class clsPurchase
 
     Friend WriteOnly Property BegDate() As String
         Set(ByVal Value As String)
-            _BegDate = Value
             ' Non-date input, including empty, becomes 1911/1/1 here and 9999/12/31 for the end,
             ' so both date filters are always appended.
-            _BegDate = CType(IIf(IsDate(Value), Value, "1911/1/1"), String)
+            _BegDate = If(IsDate(Value), Value, "1911/1/1")
         End Set
     End Property
     Friend WriteOnly Property EndDate() As String
         Set(ByVal Value As String)
-            _EndDate = Value
-            _EndDate = CType(IIf(IsDate(Value), Value, "9999/12/31"), String)
+            _EndDate = If(IsDate(Value), Value, "9999/12/31")
         End Set
     End Property
     Friend WriteOnly Property BegID() As String
@@ -42,10 +40,9 @@ Public Class clsPurchase
     End Property
     Friend Overrides Function ClearData() As Boolean
 
-        Dim ConnectionString As SqlConnection = New SqlConnection(Me.ConnectionString)
+        Dim conn As SqlConnection = New SqlConnection(Me.ConnectionString)
         Dim intRowAffect As Integer = 0
         Dim strSQL As New StringBuilder
-        intRowAffect = 0
         ' Details must be deleted first. They are picked through the join on the header's
         ' PurchaseDate, and once the headers are gone the join matches nothing.
         strSQL.Append("DELETE PurchaseDetail  FROM PurchaseDetail INNER JOIN  ")
@@ -67,16 +64,16 @@ Public Class clsPurchase
         If _EndDate <> "" Then
             strSQL.Append("And PurchaseDate<=@EndDate ")
         End If
-        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, ConnectionString)
+        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, conn)
         commandQuery.Parameters.Add("@BegID", _BegID)
         commandQuery.Parameters.Add("@EndID", _EndID)
         commandQuery.Parameters.Add("@BegDate", _BegDate)
         commandQuery.Parameters.Add("@EndDate", _EndDate)
         Dim transaction As SqlTransaction = Nothing
         Try
-            ConnectionString.Open()
+            conn.Open()
             ' Both deletes commit together: a refused header delete keeps its details too.
-            transaction = ConnectionString.BeginTransaction()
+            transaction = conn.BeginTransaction()
             commandQuery.Transaction = transaction
             intRowAffect = commandQuery.ExecuteNonQuery()
             transaction.Commit()
@@ -87,7 +84,7 @@ Public Class clsPurchase
             ' Any exception, from Open or either DELETE, shows this one generic message.
             MessageBox.Show("清除失敗!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
-        ConnectionString.Close()
+        conn.Close()
 
     End Function
 End Class

@@ -15,18 +15,16 @@ Public Class clsQuotation
 
     Friend WriteOnly Property BegDate() As String
         Set(ByVal Value As String)
-            _BegDate = Value
             ' Non-date input, including empty, falls back to 1911/1/1, so _BegDate is never empty
             ' and the date filter below is always appended.
-            _BegDate = CType(IIf(IsDate(Value), Value, "1911/1/1"), String)
+            _BegDate = If(IsDate(Value), Value, "1911/1/1")
         End Set
     End Property
     Friend WriteOnly Property EndDate() As String
         Set(ByVal Value As String)
-            _EndDate = Value
             ' The fallback is 2070/1/1, so without a valid end date any quotation dated later is
             ' kept.
-            _EndDate = CType(IIf(IsDate(Value), Value, "2070/1/1"), String)
+            _EndDate = If(IsDate(Value), Value, "2070/1/1")
         End Set
     End Property
     Friend WriteOnly Property BegID() As String
@@ -44,10 +42,9 @@ Public Class clsQuotation
     End Property
     Friend Overrides Function ClearData() As Boolean
 
-        Dim ConnectionString As SqlConnection = New SqlConnection(Me.ConnectionString)
+        Dim conn As SqlConnection = New SqlConnection(Me.ConnectionString)
         Dim intRowAffect As Integer = 0
         Dim strSQL As New StringBuilder
-        intRowAffect = 0
         strSQL.Append("DELETE  FROM QuotationMaster ")
         strSQL.Append("WHERE QuotationNo>=@BegID And QuotationNo <=@EndID ")
         If _BegDate <> "" Then
@@ -56,13 +53,13 @@ Public Class clsQuotation
         If _EndDate <> "" Then
             strSQL.Append("And QuotationDate<=@EndDate ")
         End If
-        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, ConnectionString)
+        Dim commandQuery As SqlCommand = New SqlCommand(strSQL.ToString, conn)
         commandQuery.Parameters.Add("@BegID", _BegID)
         commandQuery.Parameters.Add("@EndID", _EndID)
         commandQuery.Parameters.Add("@BegDate", _BegDate)
         commandQuery.Parameters.Add("@EndDate", _EndDate)
         Try
-            ConnectionString.Open()
+            conn.Open()
             intRowAffect = commandQuery.ExecuteNonQuery()
             MessageBox.Show("清除成功!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ClearData = True
@@ -71,7 +68,7 @@ Public Class clsQuotation
             ' because the error is swallowed.
             MessageBox.Show("清除失敗!!", "訊息", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
-        ConnectionString.Close()
+        conn.Close()
 
     End Function
 End Class
