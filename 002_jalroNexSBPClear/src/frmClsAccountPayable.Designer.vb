@@ -18,10 +18,10 @@ Partial Class frmClsAccountPayable
     Friend WithEvents cboBegPaymentID As System.Windows.Forms.ComboBox
     Friend WithEvents dtEndDate As System.Windows.Forms.DateTimePicker
     Friend WithEvents dtBegDate As System.Windows.Forms.DateTimePicker
-    Friend WithEvents lbPurchaseProperty As System.Windows.Forms.Label
+    Friend WithEvents lbPaymentID As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents lblPurchaseDate As System.Windows.Forms.Label
+    Friend WithEvents lblPayDate As System.Windows.Forms.Label
 
     'Windows Form 設計工具所需的
     Private components As System.ComponentModel.IContainer
@@ -39,10 +39,10 @@ Partial Class frmClsAccountPayable
         Me.cboBegPaymentID = New System.Windows.Forms.ComboBox()
         Me.dtEndDate = New System.Windows.Forms.DateTimePicker()
         Me.dtBegDate = New System.Windows.Forms.DateTimePicker()
-        Me.lbPurchaseProperty = New System.Windows.Forms.Label()
+        Me.lbPaymentID = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.lblPurchaseDate = New System.Windows.Forms.Label()
+        Me.lblPayDate = New System.Windows.Forms.Label()
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -66,10 +66,10 @@ Partial Class frmClsAccountPayable
         Me.GroupBox1.Controls.Add(Me.cboBegPaymentID)
         Me.GroupBox1.Controls.Add(Me.dtEndDate)
         Me.GroupBox1.Controls.Add(Me.dtBegDate)
-        Me.GroupBox1.Controls.Add(Me.lbPurchaseProperty)
+        Me.GroupBox1.Controls.Add(Me.lbPaymentID)
         Me.GroupBox1.Controls.Add(Me.Label2)
         Me.GroupBox1.Controls.Add(Me.Label1)
-        Me.GroupBox1.Controls.Add(Me.lblPurchaseDate)
+        Me.GroupBox1.Controls.Add(Me.lblPayDate)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(408, 120)
         Me.GroupBox1.Text = "設定清除條件"
@@ -142,14 +142,14 @@ Partial Class frmClsAccountPayable
         Me.dtBegDate.Size = New System.Drawing.Size(120, 23)
         Me.dtBegDate.TabIndex = 125
         '
-        'lbPurchaseProperty
+        'lbPaymentID
         '
-        Me.lbPurchaseProperty.Location = New System.Drawing.Point(36, 64)
-        Me.lbPurchaseProperty.Name = "lbPurchaseProperty"
-        Me.lbPurchaseProperty.Size = New System.Drawing.Size(64, 24)
-        Me.lbPurchaseProperty.TabIndex = 124
-        Me.lbPurchaseProperty.Text = "付款單號"
-        Me.lbPurchaseProperty.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.lbPaymentID.Location = New System.Drawing.Point(36, 64)
+        Me.lbPaymentID.Name = "lbPaymentID"
+        Me.lbPaymentID.Size = New System.Drawing.Size(64, 24)
+        Me.lbPaymentID.TabIndex = 124
+        Me.lbPaymentID.Text = "付款單號"
+        Me.lbPaymentID.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'Label2
         '
@@ -169,14 +169,14 @@ Partial Class frmClsAccountPayable
         Me.Label1.Text = "～"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lblPurchaseDate
+        'lblPayDate
         '
-        Me.lblPurchaseDate.Location = New System.Drawing.Point(36, 32)
-        Me.lblPurchaseDate.Name = "lblPurchaseDate"
-        Me.lblPurchaseDate.Size = New System.Drawing.Size(64, 24)
-        Me.lblPurchaseDate.TabIndex = 121
-        Me.lblPurchaseDate.Text = "付款日期"
-        Me.lblPurchaseDate.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.lblPayDate.Location = New System.Drawing.Point(36, 32)
+        Me.lblPayDate.Name = "lblPayDate"
+        Me.lblPayDate.Size = New System.Drawing.Size(64, 24)
+        Me.lblPayDate.TabIndex = 121
+        Me.lblPayDate.Text = "付款日期"
+        Me.lblPayDate.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'frmClsAccountPayable
         '

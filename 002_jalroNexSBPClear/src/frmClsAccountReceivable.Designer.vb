@@ -28,10 +28,10 @@ Partial Class frmClsAccountReceivable
     Friend WithEvents txBegDate As System.Windows.Forms.TextBox
     Friend WithEvents dtEndDate As System.Windows.Forms.DateTimePicker
     Friend WithEvents dtBegDate As System.Windows.Forms.DateTimePicker
-    Friend WithEvents lbPurchaseProperty As System.Windows.Forms.Label
+    Friend WithEvents lbReceiveID As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents lblPurchaseDate As System.Windows.Forms.Label
+    Friend WithEvents lblReceiveDate As System.Windows.Forms.Label
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
@@ -48,10 +48,10 @@ Partial Class frmClsAccountReceivable
         Me.txBegDate = New System.Windows.Forms.TextBox
         Me.dtEndDate = New System.Windows.Forms.DateTimePicker
         Me.dtBegDate = New System.Windows.Forms.DateTimePicker
-        Me.lbPurchaseProperty = New System.Windows.Forms.Label
+        Me.lbReceiveID = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
         Me.Label1 = New System.Windows.Forms.Label
-        Me.lblPurchaseDate = New System.Windows.Forms.Label
+        Me.lblReceiveDate = New System.Windows.Forms.Label
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -75,10 +75,10 @@ Partial Class frmClsAccountReceivable
         Me.GroupBox1.Controls.Add(Me.txBegDate)
         Me.GroupBox1.Controls.Add(Me.dtEndDate)
         Me.GroupBox1.Controls.Add(Me.dtBegDate)
-        Me.GroupBox1.Controls.Add(Me.lbPurchaseProperty)
+        Me.GroupBox1.Controls.Add(Me.lbReceiveID)
         Me.GroupBox1.Controls.Add(Me.Label2)
         Me.GroupBox1.Controls.Add(Me.Label1)
-        Me.GroupBox1.Controls.Add(Me.lblPurchaseDate)
+        Me.GroupBox1.Controls.Add(Me.lblReceiveDate)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(408, 120)
         Me.GroupBox1.Text = "設定清除條件"
@@ -153,14 +153,14 @@ Partial Class frmClsAccountReceivable
         Me.dtBegDate.TabIndex = 152
         Me.dtBegDate.TabStop = False
         '
-        'lbPurchaseProperty
+        'lbReceiveID
         '
-        Me.lbPurchaseProperty.Location = New System.Drawing.Point(36, 60)
-        Me.lbPurchaseProperty.Name = "lbPurchaseProperty"
-        Me.lbPurchaseProperty.Size = New System.Drawing.Size(64, 24)
-        Me.lbPurchaseProperty.TabIndex = 151
-        Me.lbPurchaseProperty.Text = "收款單號"
-        Me.lbPurchaseProperty.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lbReceiveID.Location = New System.Drawing.Point(36, 60)
+        Me.lbReceiveID.Name = "lbReceiveID"
+        Me.lbReceiveID.Size = New System.Drawing.Size(64, 24)
+        Me.lbReceiveID.TabIndex = 151
+        Me.lbReceiveID.Text = "收款單號"
+        Me.lbReceiveID.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'Label2
         '
@@ -180,14 +180,14 @@ Partial Class frmClsAccountReceivable
         Me.Label1.Text = "～"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lblPurchaseDate
+        'lblReceiveDate
         '
-        Me.lblPurchaseDate.Location = New System.Drawing.Point(36, 28)
-        Me.lblPurchaseDate.Name = "lblPurchaseDate"
-        Me.lblPurchaseDate.Size = New System.Drawing.Size(64, 24)
-        Me.lblPurchaseDate.TabIndex = 148
-        Me.lblPurchaseDate.Text = "收款日期"
-        Me.lblPurchaseDate.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lblReceiveDate.Location = New System.Drawing.Point(36, 28)
+        Me.lblReceiveDate.Name = "lblReceiveDate"
+        Me.lblReceiveDate.Size = New System.Drawing.Size(64, 24)
+        Me.lblReceiveDate.TabIndex = 148
+        Me.lblReceiveDate.Text = "收款日期"
+        Me.lblReceiveDate.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'frmClsAccountReceivable
         '

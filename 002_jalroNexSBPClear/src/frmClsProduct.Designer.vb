@@ -16,7 +16,7 @@ Partial Class frmClsProduct
     Friend WithEvents txBegProductID As System.Windows.Forms.TextBox
     Friend WithEvents txEndProductID As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents lbDeliveryID As System.Windows.Forms.Label
+    Friend WithEvents lbProductID As System.Windows.Forms.Label
     '注意:  以下為 Windows 表單設計工具所需的程序
     '可以使用 Windows 表單設計工具進行修改。
     '請不要使用程式碼編輯器進行修改。
@@ -28,7 +28,7 @@ Partial Class frmClsProduct
         Me.txBegProductID = New System.Windows.Forms.TextBox
         Me.txEndProductID = New System.Windows.Forms.TextBox
         Me.Label2 = New System.Windows.Forms.Label
-        Me.lbDeliveryID = New System.Windows.Forms.Label
+        Me.lbProductID = New System.Windows.Forms.Label
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -49,7 +49,7 @@ Partial Class frmClsProduct
         Me.GroupBox1.Controls.Add(Me.txBegProductID)
         Me.GroupBox1.Controls.Add(Me.txEndProductID)
         Me.GroupBox1.Controls.Add(Me.Label2)
-        Me.GroupBox1.Controls.Add(Me.lbDeliveryID)
+        Me.GroupBox1.Controls.Add(Me.lbProductID)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(408, 96)
         Me.GroupBox1.Text = "設定清除條件"
@@ -99,14 +99,14 @@ Partial Class frmClsProduct
         Me.Label2.Text = "～"
         Me.Label2.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lbDeliveryID
+        'lbProductID
         '
-        Me.lbDeliveryID.Location = New System.Drawing.Point(34, 36)
-        Me.lbDeliveryID.Name = "lbDeliveryID"
-        Me.lbDeliveryID.Size = New System.Drawing.Size(72, 24)
-        Me.lbDeliveryID.TabIndex = 118
-        Me.lbDeliveryID.Text = "品名編號"
-        Me.lbDeliveryID.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lbProductID.Location = New System.Drawing.Point(34, 36)
+        Me.lbProductID.Name = "lbProductID"
+        Me.lbProductID.Size = New System.Drawing.Size(72, 24)
+        Me.lbProductID.TabIndex = 118
+        Me.lbProductID.Text = "品名編號"
+        Me.lbProductID.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'frmClsProduct
         '

@@ -21,7 +21,7 @@ Partial Class frmClsPurchase
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents txBegPurchaseID As System.Windows.Forms.TextBox
     Friend WithEvents cboEndPurchaseID As System.Windows.Forms.ComboBox
-    Friend WithEvents lbDeliveryID As System.Windows.Forms.Label
+    Friend WithEvents lbPurchaseID As System.Windows.Forms.Label
     Friend WithEvents cboBegPurchaseID As System.Windows.Forms.ComboBox
     Friend WithEvents dtEndDate As System.Windows.Forms.DateTimePicker
     Friend WithEvents dtBegDate As System.Windows.Forms.DateTimePicker
@@ -43,7 +43,7 @@ Partial Class frmClsPurchase
         Me.Label2 = New System.Windows.Forms.Label
         Me.Label1 = New System.Windows.Forms.Label
         Me.lblPurchaseDate = New System.Windows.Forms.Label
-        Me.lbDeliveryID = New System.Windows.Forms.Label
+        Me.lbPurchaseID = New System.Windows.Forms.Label
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -70,7 +70,7 @@ Partial Class frmClsPurchase
         Me.GroupBox1.Controls.Add(Me.Label2)
         Me.GroupBox1.Controls.Add(Me.Label1)
         Me.GroupBox1.Controls.Add(Me.lblPurchaseDate)
-        Me.GroupBox1.Controls.Add(Me.lbDeliveryID)
+        Me.GroupBox1.Controls.Add(Me.lbPurchaseID)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(408, 120)
         Me.GroupBox1.Text = "設定清除條件"
@@ -170,14 +170,14 @@ Partial Class frmClsPurchase
         Me.lblPurchaseDate.Text = "進貨日期"
         Me.lblPurchaseDate.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
-        'lbDeliveryID
+        'lbPurchaseID
         '
-        Me.lbDeliveryID.Location = New System.Drawing.Point(36, 64)
-        Me.lbDeliveryID.Name = "lbDeliveryID"
-        Me.lbDeliveryID.Size = New System.Drawing.Size(64, 24)
-        Me.lbDeliveryID.TabIndex = 122
-        Me.lbDeliveryID.Text = "進貨單號"
-        Me.lbDeliveryID.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lbPurchaseID.Location = New System.Drawing.Point(36, 64)
+        Me.lbPurchaseID.Name = "lbPurchaseID"
+        Me.lbPurchaseID.Size = New System.Drawing.Size(64, 24)
+        Me.lbPurchaseID.TabIndex = 122
+        Me.lbPurchaseID.Text = "進貨單號"
+        Me.lbPurchaseID.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'frmClsPurchase
         '
