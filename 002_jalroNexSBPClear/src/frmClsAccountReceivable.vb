@@ -21,7 +21,7 @@ Public Class frmClsAccountReceivable
     ''' <summary>
     ''' Both 20-pixel combos serve only as lookup buttons beside the number boxes.
     ''' </summary>
-    Private Sub cboBegRecCheckNo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cboBegReceiveID.MouseDown, cboEndReceiveID.MouseDown
+    Private Sub cboBegReceiveID_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cboBegReceiveID.MouseDown, cboEndReceiveID.MouseDown
         ShowSelectForm(sender)
     End Sub
 

@@ -15,9 +15,6 @@ Public Class frmClsPurchase
 
 #End Region
 
-#Region "28380"
-
-
 #Region "Other Control Event Procedures"
 
     Private Sub dtBegDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtBegDate.ValueChanged
@@ -30,7 +27,7 @@ Public Class frmClsPurchase
 
 #Region "SelectForm Configure"
 
-    Private Sub cboSupplierName_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cboEndPurchaseID.MouseDown, cboBegPurchaseID.MouseDown
+    Private Sub cboBegPurchaseID_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cboEndPurchaseID.MouseDown, cboBegPurchaseID.MouseDown
         '****
         '功能：設定選項視窗呼叫時的座標連接呼叫程式
         '****
@@ -42,22 +39,20 @@ Public Class frmClsPurchase
         '功能：顯示選項視窗
         '****
         Dim frm As WINBase.frmSelectData
-        ' The popup's left edge always follows the begin receipt text box, for both lookup
+        ' The popup's left edge always follows the begin text box, for both lookup
         ' buttons.
-        Dim x As Integer = 0 + 3 + Me.Location.X + GroupBox1.Location.X + txBegPurchaseID.Location.X
+        Dim x As Integer = 3 + Me.Location.X + GroupBox1.Location.X + txBegPurchaseID.Location.X
         ' The popup opens just below the clicked combo's own row; sender is late bound, so it must
         ' expose Location and Height.
-        Dim y As Integer = 0 + 23 + Me.Location.Y + GroupBox1.Location.Y + sender.Location.Y + sender.Height
-        Dim funName As String
+        Dim y As Integer = 23 + Me.Location.Y + GroupBox1.Location.Y + sender.Location.Y + sender.Height
 
         ' Mid from position 4 drops the "cbo" prefix, so "cboBegPurchaseID" becomes
         ' "BegPurchaseID".
         frm = New WINBase.frmSelectData(x, y, Mid(sender.name, 4))
         frm.SetParentForm = Me
 
-        funName = sender.name
         ' Matches the designer control names; renaming a combo silently disables its lookup.
-        Select Case funName
+        Select Case sender.name
             Case "cboBegPurchaseID"
                 frm.OriDataID = txBegPurchaseID.Text
                 ' The text box changes only on OK with a non-empty ID.
@@ -100,8 +95,6 @@ Public Class frmClsPurchase
     Private Sub bnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnCancel.Click
         Me.Close()
     End Sub
-
-#End Region
 
 #End Region
 

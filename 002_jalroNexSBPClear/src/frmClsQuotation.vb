@@ -15,9 +15,6 @@ Public Class frmClsQuotation
 
 #End Region
 
-#Region "28380"
-
-
 #Region "Other Control Event Procedures"
 
     Private Sub dtBegDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtBegDate.ValueChanged
@@ -44,20 +41,18 @@ Public Class frmClsQuotation
         Dim frm As WINBase.frmSelectData
         ' The popup's left edge always follows the begin text box, for both lookup
         ' buttons.
-        Dim x As Integer = 0 + 3 + Me.Location.X + GroupBox1.Location.X + txBegQuotationNo.Location.X
+        Dim x As Integer = 3 + Me.Location.X + GroupBox1.Location.X + txBegQuotationNo.Location.X
         ' The popup opens just below the clicked combo's own row; sender is late bound, so it must
         ' expose Location and Height.
-        Dim y As Integer = 0 + 23 + Me.Location.Y + GroupBox1.Location.Y + sender.Location.Y + sender.Height
-        Dim funName As String
+        Dim y As Integer = 23 + Me.Location.Y + GroupBox1.Location.Y + sender.Location.Y + sender.Height
 
         ' Mid from position 4 drops the "cbo" prefix, so "cboBegQuotationNo" becomes
         ' "BegQuotationNo".
         frm = New WINBase.frmSelectData(x, y, Mid(sender.name, 4))
         frm.SetParentForm = Me
 
-        funName = sender.name
         ' Matches the designer control names; renaming a combo silently disables its lookup.
-        Select Case funName
+        Select Case sender.name
             Case "cboBegQuotationNo"
                 frm.OriDataID = txBegQuotationNo.Text
                 ' The text box changes only on OK with a non-empty ID.
@@ -100,8 +95,6 @@ Public Class frmClsQuotation
     Private Sub bnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnCancel.Click
         Me.Close()
     End Sub
-
-#End Region
 
 #End Region
 
