@@ -250,7 +250,7 @@ Public Class CSAccounting
                         ' A zero quantity gives a zero unit price instead of dividing by zero.
                         ' For example, 100.00 / 3 rounds to 33.33.
                         If PurchaseQTY <> 0 Then
-                            PurchaseUnitPrice = objUti.RoundValue(CDbl(PurchaseAMT / PurchaseQTY), 2)
+                            PurchaseUnitPrice = objUti.RoundValue(PurchaseAMT / PurchaseQTY, 2)
                         Else
                             PurchaseUnitPrice = 0
                         End If

@@ -57,7 +57,7 @@ Public Class DeliveryOrder
         Set(ByVal Value As String)
             ' A value that is not a date falls back to the open lower bound, so the filter then
             ' keeps all earlier dates.
-            mstrBegDate = CType(IIf(IsDate(Value), Value, "1911/1/1"), String)
+            mstrBegDate = If(IsDate(Value), Value, "1911/1/1")
             mstrBegDate = Format(mstrBegDate, "Short Date")
         End Set
     End Property
@@ -65,7 +65,7 @@ Public Class DeliveryOrder
     Public WriteOnly Property EndDate() As String
         Set(ByVal Value As String)
             ' A value that is not a date falls back to the open upper bound.
-            mstrEndDate = CType(IIf(IsDate(Value), Value, "9999/12/31"), String)
+            mstrEndDate = If(IsDate(Value), Value, "9999/12/31")
             mstrEndDate = Format(mstrEndDate, "Short Date")
         End Set
     End Property
@@ -97,7 +97,7 @@ Public Class DeliveryOrder
     Public WriteOnly Property BegInvDate() As String
         Set(ByVal Value As String)
             ' Same fallback as BegDate, applied to the invoice date.
-            mstrBegInvDate = CType(IIf(IsDate(Value), Value, "1911/1/1"), String)
+            mstrBegInvDate = If(IsDate(Value), Value, "1911/1/1")
             mstrBegInvDate = Format(mstrBegInvDate, "Short Date")
         End Set
     End Property
@@ -105,7 +105,7 @@ Public Class DeliveryOrder
     Public WriteOnly Property EndInvDate() As String
         Set(ByVal Value As String)
             ' Same fallback as EndDate, applied to the invoice date.
-            mstrEndInvDate = CType(IIf(IsDate(Value), Value, "9999/12/31"), String)
+            mstrEndInvDate = If(IsDate(Value), Value, "9999/12/31")
             mstrEndInvDate = Format(mstrEndInvDate, "Short Date")
         End Set
     End Property
@@ -402,8 +402,8 @@ Public Class DeliveryOrder
             End If
         End If
         '設定自動編號值
-        StrID = CStr(strCriterial) & "01"
-        intLen = CInt(Len(strCriterial))
+        StrID = strCriterial & "01"
+        intLen = Len(strCriterial)
         Dim rdr As SqlDataReader
         Try
             cn = New SqlConnection(MyBase.ConnectionString)

@@ -74,13 +74,13 @@ Public Class IV100
         Set(ByVal Value As String)
             ' Text that IsDate rejects is replaced by the default instead of reaching the DateTime
             ' parameter.
-            mstrBegInvDate = CType(IIf(IsDate(Value), Value, "1911/1/1"), String)
+            mstrBegInvDate = If(IsDate(Value), Value, "1911/1/1")
             mstrBegInvDate = Format(mstrBegInvDate, "Short Date")
         End Set
     End Property
     Public WriteOnly Property EndInvDate() As String
         Set(ByVal Value As String)
-            mstrEndInvDate = CType(IIf(IsDate(Value), Value, "9999/12/31"), String)
+            mstrEndInvDate = If(IsDate(Value), Value, "9999/12/31")
             mstrEndInvDate = Format(mstrEndInvDate, "Short Date")
         End Set
     End Property
@@ -134,8 +134,8 @@ Public Class IV100
             'Create the SelectCommand
             sdaInvoiceDetail.Fill(dsReturn, DetailTableName)
 
-            tblMaster = CType(dsReturn.Tables(MasterTableName), DataTable)
-            tblDetail = CType(dsReturn.Tables(DetailTableName), DataTable)
+            tblMaster = dsReturn.Tables(MasterTableName)
+            tblDetail = dsReturn.Tables(DetailTableName)
             Dim strParentColumn As String = "InvoiceBill"
             Dim strChildColumn As String = "InvoiceOrder"
             Dim myRelation As DataRelation
@@ -204,10 +204,10 @@ Public Class IV100
 
             .Parameters.Item("@UnifyNo").Value = Me.mstrUnifyNo
             .Parameters.Item("@DBType").Value = Me.mstrDBType
-            .Parameters.Item("@BegInvNo").Value = CType(mstrBegInvNo, String)
-            .Parameters.Item("@EndInvNo").Value = CType(mstrEndInvNo, String)
-            .Parameters.Item("@BegInvDate").Value = CType(mstrBegInvDate, String)
-            .Parameters.Item("@EndInvDate").Value = CType(mstrEndInvDate, String)
+            .Parameters.Item("@BegInvNo").Value = mstrBegInvNo
+            .Parameters.Item("@EndInvNo").Value = mstrEndInvNo
+            .Parameters.Item("@BegInvDate").Value = mstrBegInvDate
+            .Parameters.Item("@EndInvDate").Value = mstrEndInvDate
         End With
     End Sub
 
@@ -662,7 +662,7 @@ Public Class IV100
         Try
 
             Dim tblMaster As DataTable
-            tblMaster = CType(inDS.Tables(MasterTableName), DataTable)
+            tblMaster = inDS.Tables(MasterTableName)
             If Not tblMaster Is Nothing Then
                 cntUpdateRow = sdaInvoiceMaster.Update(tblMaster)
             End If

@@ -88,14 +88,14 @@ Public Class PurchaseOrder
     '發票日期起
     Public WriteOnly Property BegInvDate() As String
         Set(ByVal Value As String)
-            mstrBegInvDate = CStr(IIf(IsDate(Value), Value, "1911/1/1"))
+            mstrBegInvDate = If(IsDate(Value), Value, "1911/1/1")
             mstrBegInvDate = Format(mstrBegInvDate, "Short Date")
         End Set
     End Property
     '發票日期迄
     Public WriteOnly Property EndInvDate() As String
         Set(ByVal Value As String)
-            mstrEndInvDate = CStr(IIf(IsDate(Value), Value, "9999/12/31"))
+            mstrEndInvDate = If(IsDate(Value), Value, "9999/12/31")
             mstrEndInvDate = Format(mstrEndInvDate, "Short Date")
         End Set
     End Property

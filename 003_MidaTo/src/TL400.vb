@@ -96,7 +96,7 @@ Public Class TL400
         Set(ByVal Value As String)
             ' An input that is not a date falls back to "1911/1/1", which leaves the start of
             ' the range open.
-            _PurchaseBegDate = IIf(IsDate(Value), Value, "1911/1/1").ToString
+            _PurchaseBegDate = If(IsDate(Value), Value, "1911/1/1")
             _PurchaseBegDate = Format(_PurchaseBegDate, "Short Date")
         End Set
     End Property
@@ -105,7 +105,7 @@ Public Class TL400
         Set(ByVal Value As String)
             ' An input that is not a date falls back to "2070/1/1", not the field's initial
             ' "2070/12/31".
-            _PurchaseEndDate = IIf(IsDate(Value), Value, "2070/1/1").ToString
+            _PurchaseEndDate = If(IsDate(Value), Value, "2070/1/1")
             _PurchaseEndDate = Format(_PurchaseEndDate, "Short Date")
         End Set
     End Property
@@ -130,7 +130,7 @@ Public Class TL400
 
     Public WriteOnly Property OrderBegDate() As String
         Set(ByVal Value As String)
-            _OrderBegDate = IIf(IsDate(Value), Value, "1911/1/1").ToString
+            _OrderBegDate = If(IsDate(Value), Value, "1911/1/1")
             _OrderBegDate = Format(_OrderBegDate, "Short Date")
         End Set
     End Property

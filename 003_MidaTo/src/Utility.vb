@@ -21,12 +21,10 @@ Public Class Utility
     Friend Function AutoIncreseNo(ByVal xNumber As String) As String
 
         Dim xLen As Integer
-        Dim xCode As String
         Dim xStr As String
         Dim sStr As String
 
         xNumber = Trim(xNumber)
-        xCode = xNumber
         xLen = Len(xNumber)
         ' Returns Nothing for empty or digit-free input; trailing non-digits are dropped.
         If xLen < 1 Then Exit Function
@@ -58,8 +56,7 @@ Public Class Utility
         ' When the carry passes every digit the result compares lower, so a 0 is appended instead:
         ' A99 becomes A00, then A990.
         If xNumber <= sStr Then xNumber = sStr & "0"
-        xCode = xNumber
-        AutoIncreseNo = xCode
+        AutoIncreseNo = xNumber
 
     End Function
 
@@ -131,7 +128,7 @@ Public Class Utility
             If Shu <= (1 / 1000000) Then Shu = 1
             ' Int floors, so halves round toward positive infinity (-2.5 gives -2), and the extra
             ' 0.0000001 offsets binary error: 1.005 with 2 decimals gives 1.01.
-            n = CDbl(Int(Value * Shu + 0.5000001) / Shu)
+            n = Int(Value * Shu + 0.5000001) / Shu
         End If
         Return n
     End Function
